@@ -58,7 +58,7 @@ Friend Module mGlobals
 
 #End Region
 
-    Public gPortfolios As Microsoft.VisualBasic.Collection
+    Public gPortfolios As Global.Microsoft.VisualBasic.Collection
     Public g_SelectedPortfolio As Integer
     ''' <summary>
     ''' Index into gPortfolios, which starts at 1. The details form is detached before the index
@@ -93,9 +93,9 @@ Friend Module mGlobals
 
         Try
             gStocks = New CStocks
-            gPortfolios = New Microsoft.VisualBasic.Collection
+            gPortfolios = New Global.Microsoft.VisualBasic.Collection
 
-            sFullPath = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName.CodeBase)
+            sFullPath = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location)
             ' The file name constant starts with a backslash because it is joined to the
             ' directory by plain concatenation.
             fs = New IO.FileStream(sFullPath & StocksAndPortfoliosFileName, IO.FileMode.Open)
@@ -139,7 +139,7 @@ Friend Module mGlobals
         Dim bw As IO.BinaryWriter = Nothing
 
         Try
-            sFullPath = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName.CodeBase)
+            sFullPath = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location)
             fs = New IO.FileStream(sFullPath & StocksAndPortfoliosFileName, IO.FileMode.Create)
             bw = New IO.BinaryWriter(fs)
             ' The current version is always written, whatever gFileVersion held after loading.
@@ -385,7 +385,7 @@ Friend Module mGlobals
     Public Sub ShowHelp()
         Try
             ' help.htm is expected next to the executable. Errors opening it are ignored.
-            OpenUrl("file://" & IO.Path.Combine(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName.CodeBase), "help.htm"))
+            OpenUrl("file://" & IO.Path.Combine(System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location), "help.htm"))
         Catch ex As Exception
         End Try
     End Sub

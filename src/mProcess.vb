@@ -6,6 +6,7 @@ Module mProcess
     ''' Declared as a class so it is marshalled by reference. Field order must match the native
     ''' layout. 15 fields of 4 bytes each give the 60 used as cbSize.
     ''' </summary>
+    <StructLayout(LayoutKind.Sequential)> _
     Public Class CSHELLEXECUTEEX
         Public cbSize As UInteger
         Public fMask As UInteger

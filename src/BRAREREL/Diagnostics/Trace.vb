@@ -6,7 +6,7 @@ Public Class Trace
     Shared Sub New()
         ' trace.log sits beside the executing assembly. It is opened for append once per process
         ' and never closed.
-        mTraceLogPath = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase) & "\trace.log"
+        mTraceLogPath = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location) & "\trace.log"
         mTS = System.IO.File.AppendText(mTraceLogPath)
 
         mTS.WriteLine("============================")

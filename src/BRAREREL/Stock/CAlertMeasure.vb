@@ -42,4 +42,9 @@ Public Class CAlertMeasure
     End Sub
 
 End Class
+
+Public Enum Measure
+    Points
+    Percents
+End Enum
 End Namespace

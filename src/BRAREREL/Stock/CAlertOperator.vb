@@ -50,4 +50,12 @@ Public Class CAlertOperator
         If s = "greater" Then m_Value = AlertOperator.ValueGreater
     End Sub
 End Class
+
+Public Enum AlertOperator
+    ValueLower
+    ValueLowerOrEquals
+    ValueEquals
+    ValueGreaterOrEquals
+    ValueGreater
+End Enum
 End Namespace

@@ -48,4 +48,11 @@ Public Class CAlertPropertyName
         Return m_Value
     End Function
 End Class
+
+Public Enum PropertyName
+    PropertyPrice
+    PropertyVolume
+    PropertyHigh
+    PropertyLow
+End Enum
 End Namespace

@@ -9,7 +9,7 @@ Public Class CPortfolio
     Implements IStorable, IDisposable
 
     Private m_Name As String = String.Empty
-    Private m_Stocks As New Microsoft.VisualBasic.Collection
+    Private m_Stocks As New Global.Microsoft.VisualBasic.Collection
 
     Public Event OnStockListChanged()
 
@@ -48,7 +48,7 @@ Public Class CPortfolio
     End Sub
 
     Public Sub Clear()
-        m_Stocks = New Microsoft.VisualBasic.Collection
+        m_Stocks = New Global.Microsoft.VisualBasic.Collection
         gStocks.FreeEmptyStocks()
         RaiseEvent OnStockListChanged()
     End Sub
@@ -83,7 +83,7 @@ Public Class CPortfolio
         Try
             br = New BinaryReader(s)
             m_Name = br.ReadString()
-            m_Stocks = New Microsoft.VisualBasic.Collection
+            m_Stocks = New Global.Microsoft.VisualBasic.Collection
 
             Dim count As Integer = br.ReadInt32()
 

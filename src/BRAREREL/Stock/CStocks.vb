@@ -504,5 +504,11 @@ Public Class CStocks
 
 End Class
 'Class End  
+
+Public Enum DownloadDataTypes
+    YahooRealTime
+    YahooECN
+End Enum
+
 End Namespace
 'Namespace End
