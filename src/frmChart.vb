@@ -282,7 +282,9 @@ Public Class frmChart
         End If
 
         ' Runs for every key, so any key press reloads whatever stock PortfolioDetails has
-        ' selected.
+        ' selected; the update handler moves to that stock with it.
+        If mStock IsNot Nothing Then RemoveHandler mStock.OnChange, AddressOf UpdateChart
         Stock = mGlobals.PortfolioDetails.SelectedStock
+        If mStock IsNot Nothing Then AddHandler mStock.OnChange, AddressOf UpdateChart
     End Sub
 End Class
