@@ -1,0 +1,211 @@
+Imports System.Globalization
+Imports System.Threading
+
+<Collection("Program")>
+Public Class PortfolioDetailsTests
+    Private mAnswers As New System.Collections.Generic.Queue(Of Action(Of Form))
+    Private mSeen As New System.Collections.Generic.List(Of Form)
+    Private mUnexpected As Integer
+
+    ''' <summary>
+    ''' Each modal dialog the program opens gets the next answer; one beyond them is cancelled
+    ''' and counted, so a test never hangs.
+    ''' </summary>
+    Private Sub ClickAnswering(ByVal item As MenuItem, ByVal ParamArray answers() As Action(Of Form))
+        For Each a As Action(Of Form) In answers
+            mAnswers.Enqueue(a)
+        Next
+        Dim t As New System.Windows.Forms.Timer
+        t.Interval = 100
+        AddHandler t.Tick, AddressOf AnswerTick
+        t.Start()
+        Try
+            item.PerformClick()
+        Finally
+            t.Dispose()
+        End Try
+        Assert.Equal(0, mAnswers.Count)
+        Assert.Equal(0, mUnexpected)
+    End Sub
+
+    Private Sub AnswerTick(ByVal sender As Object, ByVal e As EventArgs)
+        For Each f As Form In Application.OpenForms
+            If f.Modal AndAlso f.Visible AndAlso Not mSeen.Contains(f) Then
+                mSeen.Add(f)
+                If mAnswers.Count > 0 Then
+                    mAnswers.Dequeue()(f)
+                Else
+                    mUnexpected += 1
+                    f.DialogResult = DialogResult.Cancel
+                End If
+                Exit For
+            End If
+        Next
+    End Sub
+
+    Private Function View() As frmPortfolioDetails
+        Return PortfolioDetails
+    End Function
+
+    Private Sub Start()
+        StartBehindTrial()
+        SaveSetting("Fields", defaultFieldList)
+        LoadDefaultPortfolio()
+        ' The ListView keeps a selection only once the window exists, as in the program.
+        View.Show()
+    End Sub
+
+    Private Shared Function Buy(ByVal symbol As String) As Action(Of Form)
+        Return Sub(f)
+                   Dim b As frmBuyTicker = CType(f, frmBuyTicker)
+                   b.Ticker = symbol
+                   b.BasePrice = 150
+                   b.Quantity = 5
+                   b.DialogResult = DialogResult.OK
+               End Sub
+    End Function
+
+    Private Shared Function Reply(ByVal result As DialogResult) As Action(Of Form)
+        Return Sub(f) f.DialogResult = result
+    End Function
+
+    Private Function Column(ByVal i As Integer) As String
+        Dim s As String = String.Empty
+        For Each row As ListViewItem In View.lvStocks.Items
+            s &= row.SubItems(i).Text & ";"
+        Next
+        Return s
+    End Function
+
+    Private Sub Pump(ByVal ms As Integer, Optional ByVal untilChangedFrom As String = Nothing)
+        Dim stopAt As Date = Date.Now.AddMilliseconds(ms)
+        Do While Date.Now < stopAt AndAlso (untilChangedFrom Is Nothing OrElse Column(1) = untilChangedFrom)
+            Application.DoEvents()
+            Thread.Sleep(20)
+        Loop
+    End Sub
+
+    <Fact>
+    Public Sub BuyAddsRow()
+        Start()
+        ClickAnswering(View.MenuBuy, Buy("aapl"))
+        Assert.Equal(17, View.lvStocks.Items.Count)
+        Assert.Equal("AAPL", View.lvStocks.Items(16).Text)
+        Assert.Equal(750.0, gPortfolios(1).Stocks("AAPL").BaseValue)
+    End Sub
+
+    <Fact>
+    Public Sub BuyRefusesEmptyAndHeldSymbol()
+        Start()
+        ClickAnswering(View.MenuBuy, Buy(""), Reply(DialogResult.OK))
+        ClickAnswering(View.MenuBuy, Buy("MSFT"), Reply(DialogResult.OK))
+        Assert.Equal(16, View.lvStocks.Items.Count)
+        Assert.Equal(27.89, gPortfolios(1).Stocks("MSFT").BasePrice)
+    End Sub
+
+    <Fact>
+    Public Sub SellRemovesSelectedRow()
+        Start()
+        View.SelectNextStock(True)
+        ClickAnswering(View.MenuSell, Reply(DialogResult.Yes))
+        Assert.Equal(15, View.lvStocks.Items.Count)
+        Assert.False(gPortfolios(1).ContainsStock(gStocks.Item("IBM")))
+    End Sub
+
+    <Fact>
+    Public Sub ColumnsKeepOnlyFieldListNames()
+        Start()
+        ClickAnswering(View.MenuColumns, Sub(f)
+                                             CType(f, frmInputBox).txtInput.Text = "Symbol;Quantity;Bogus; B.Val;P.Date"
+                                             f.DialogResult = DialogResult.OK
+                                         End Sub)
+        Try
+            Assert.Equal("Symbol;Quantity;B.Val;P.Date", GetSetting("Fields", ""))
+            Assert.Equal(4, View.lvStocks.Columns.Count)
+            Assert.Equal("P.Date", View.lvStocks.Columns(3).Text)
+            Assert.Equal("100", View.lvStocks.Items(0).SubItems(1).Text)
+        Finally
+            SaveSetting("Fields", defaultFieldList)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DemoDownloadChangesPricesUntilStopped()
+        Start()
+        View.MenuDemoMode.PerformClick()
+        Assert.True(gStocks.DemoMode)
+        ClickAnswering(View.MenuDownload, Sub(f)
+                                              Dim g As frmGetInterval = CType(f, frmGetInterval)
+                                              g.Interval = 2
+                                              g.Decimals = 2
+                                              g.DialogResult = DialogResult.OK
+                                          End Sub)
+        Assert.True(gStocks.Downloading)
+        Assert.Equal("Stop Download", View.MenuDownload.Text)
+        Dim prices As String = Column(1)
+        Pump(5000, prices)
+        Assert.NotEqual(prices, Column(1))
+
+        View.MenuDownload.PerformClick()
+        Assert.False(gStocks.Downloading)
+        Assert.Equal("Start Download", View.MenuDownload.Text)
+        prices = Column(1)
+        Pump(2500)
+        Assert.Equal(prices, Column(1))
+    End Sub
+
+    <Fact>
+    Public Sub ZeroIntervalStartsNothingAndSaysSo()
+        Start()
+        ClickAnswering(View.MenuDownload, Sub(f)
+                                              CType(f, frmGetInterval).txtInterval.Text = "soon"
+                                              f.DialogResult = DialogResult.OK
+                                          End Sub, Reply(DialogResult.OK))
+        Assert.False(gStocks.Downloading)
+        Assert.Equal("Start Download", View.MenuDownload.Text)
+    End Sub
+
+    <Fact>
+    Public Sub RowsShowEveryFieldFormattedTheAlertMarkAndTotals()
+        Dim culture As CultureInfo = Thread.CurrentThread.CurrentCulture
+        Thread.CurrentThread.CurrentCulture = CultureInfo.InvariantCulture
+        Try
+            StartBehindTrial()
+            SaveSetting("Fields", String.Join(";", FieldList))
+            Dim s As CStock = gStocks.Item("MSFT")
+            s.Price = 1234.5 : s.Net = -24.69 : s.Bid = 1234.75 : s.Ask = 1234.25
+            s.Open = 1250 : s.High = 1260.1 : s.Low = 1230 : s.Volume = 1234567
+            Dim a As New CAlert(PropertyName.PropertyPrice, AlertOperator.ValueGreater, Measure.Points, 1000)
+            s.Alerts.Add(a)
+            gEditAlerts = False
+            a.GetAlert(s)
+            LoadDefaultPortfolio()
+
+            Dim row As ListViewItem = View.lvStocks.Items(0)
+            Dim texts As New System.Collections.Generic.List(Of String)
+            For Each cell As ListViewItem.ListViewSubItem In row.SubItems
+                texts.Add(cell.Text)
+            Next
+            Assert.Equal(New String() {"MSFT", "1,234.50", "-24.69", "-2.00%", "1,234.75", "1,234.25", _
+                "1,250.00", "1,260.10", "1,230.00", "1,234,567", "100", "2,789.00", "123,450.00", "0.0%", _
+                "121,004.90", Today.ToString("MM/dd/yyyy")}, texts.ToArray())
+            Assert.Equal(Color.Yellow, row.BackColor)
+            Assert.NotEqual(Color.Yellow, View.lvStocks.Items(1).BackColor)
+            Assert.Equal("Default portfolio", View.Text)
+            Assert.Equal("Cost 67,295.00  Value 123,450.00" & ControlChars.NewLine & "Gain +56,155.00 (+83.45%)", _
+                View.lblTotals.Text)
+        Finally
+            Thread.CurrentThread.CurrentCulture = culture
+            SaveSetting("Fields", defaultFieldList)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SelectNextStockWrapsAtBothEnds()
+        Start()
+        View.SelectNextStock(False)
+        Assert.Equal("ORA", View.SelectedStock.Symbol)
+        View.SelectNextStock(True)
+        Assert.Equal("MSFT", View.SelectedStock.Symbol)
+    End Sub
+End Class
