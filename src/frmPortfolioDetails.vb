@@ -108,7 +108,7 @@ Public Class frmPortfolioDetails
         For Each row In Me.lvStocks.Items
             item = CType(row.Tag, CPortfolioItem)
             For i = 0 To mFields.Length - 1
-                row.SubItems(i).Text = FieldValue(item, mFields(i))
+                row.SubItems(i).Text = frmTickerDetails.FieldValue(mFields(i), item.Stock, item)
             Next
             If AlertFired(item.Stock) Then
                 row.BackColor = Color.Yellow
@@ -133,34 +133,6 @@ Public Class frmPortfolioDetails
             If anAlert.AlertSet Then Return True
         Next
         Return False
-    End Function
-
-    ''' <summary>
-    ''' The text of one FieldList column for a holding; a name not in FieldList gives "".
-    ''' </summary>
-    Private Function FieldValue(ByVal item As CPortfolioItem, ByVal field As String) As String
-        With item.Stock
-            Select Case field
-                Case "Symbol" : Return .Symbol
-                Case "Price" : Return .Price.ToString(PriceFormat)
-                Case "Change" : Return .Net.ToString(SignPriceFormat)
-                Case "Ch.%" : Return .NetPercent.ToString(PercentFormat)
-                Case "Bid" : Return .Bid.ToString(PriceFormat)
-                Case "Ask" : Return .Ask.ToString(PriceFormat)
-                Case "Open" : Return .Open.ToString(PriceFormat)
-                Case "High" : Return .High.ToString(PriceFormat)
-                Case "Low" : Return .Low.ToString(PriceFormat)
-                Case "Volume" : Return .Volume.ToString("#,###,##0")
-                Case "Quantity" : Return item.Quantity.ToString()
-                Case "B.Val" : Return item.BaseValue.ToString(PriceFormat)
-                Case "Val." : Return item.CurrentValue.ToString(PriceFormat)
-                ' ARR is already in percent (21 means 21%), so PercentFormat would scale it again.
-                Case "ARR" : Return item.ARR.ToString("+0.00;-0.00;0.0") & "%"
-                Case "Ch.MV" : Return item.ChMV.ToString(PriceFormat)
-                Case "P.Date" : Return item.PurchaseDate.ToShortDateString()
-            End Select
-        End With
-        Return String.Empty
     End Function
 
     ''' <summary>
