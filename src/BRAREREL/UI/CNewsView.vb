@@ -518,7 +518,8 @@ Public Class CNewsView : Inherits Control
     If bSelected Then
       ' Scrolls so the item's bottom is visible. The last item always scrolls to the very end.
       If (((starty + m_itemsHeights(m_selectedItem)) > (m_sb.Value + Me.Height - 2)) Or (m_selectedItem = m_news.Count - 1)) Then
-        m_sb.Value = (starty + m_itemsHeights(m_selectedItem) + m_delimiterSpace) - Me.Height + 1
+        ' Content shorter than the view gives a negative value, which the scrollbar refuses.
+        m_sb.Value = Math.Max(0, (starty + m_itemsHeights(m_selectedItem) + m_delimiterSpace) - Me.Height + 1)
       End If
 
       'Bring SELECTED ITEM into view
@@ -573,7 +574,8 @@ Public Class CNewsView : Inherits Control
       If ((m_itemsbuf.Height - m_sb.Value) > (Me.Height - 2)) Then
         start = m_sb.Value
       Else
-        start = m_itemsbuf.Height - Me.Height + 2
+        ' Items shorter than the view start at its top.
+        start = Math.Max(0, m_itemsbuf.Height - Me.Height + 2)
       End If
       ' Drawn at (1,1), which leaves a one-pixel margin inside the control.
       g.DrawImage(m_itemsbuf, 1, 1, New Rectangle(0, start, Me.Width - m_sb.Width - 2, Me.Height - 2), GraphicsUnit.Pixel)
@@ -616,6 +618,13 @@ Public Class CNewsView : Inherits Control
     End If
   End Sub
 #Region " Key Presses "
+  ''' <summary>
+  ''' Up and Down come to KeyDown instead of moving the focus to another control.
+  ''' </summary>
+  Protected Overrides Function IsInputKey(ByVal keyData As System.Windows.Forms.Keys) As Boolean
+    If keyData = Windows.Forms.Keys.Up OrElse keyData = Windows.Forms.Keys.Down Then Return True
+    Return MyBase.IsInputKey(keyData)
+  End Function
   ''' <summary>
   ''' Up and Down stop at the first and last items. Enter reports the selected item.
   ''' </summary>
