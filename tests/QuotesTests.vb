@@ -66,7 +66,7 @@ End Class
 <Collection("Program")>
 Public Class QuotesTests
     Private Const Msft As String = "MSFT,Microsoft Corporation,27.87,+0.25,27.62,27.95,27.55,48213500,27.86,27.88,3/2/2007,4:05pm" & vbLf
-    Private Const Ibm As String = "IBM,International Business Machines,90.16,-0.54,90.70,91.02,89.87,6123400,90.15,90.18,3/2/2007,10:30am" & vbLf
+    Private Const Ibm As String = "IBM,International Business Machines,90.16,-0.54,90.70,91.02,89.87,6123400,90.15,90.18,3/2/2007,12:30pm" & vbLf
 
     Private Function Download(ByVal type As DownloadDataTypes, ByVal ParamArray symbols() As String) As CStock()
         StartBehindTrial()
@@ -87,7 +87,7 @@ Public Class QuotesTests
                 Assert.Equal(New Date(2007, 3, 2, 16, 5, 0), .YahooDate)
             End With
             Assert.Equal(-0.54, s(1).Net)
-            Assert.Equal(New Date(2007, 3, 2, 10, 30, 0), s(1).YahooDate)
+            Assert.Equal(New Date(2007, 3, 2, 12, 30, 0), s(1).YahooDate)
         End Using
     End Sub
 

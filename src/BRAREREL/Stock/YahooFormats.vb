@@ -17,8 +17,8 @@ Friend Module YahooFormats
             ItemTimePart = Split(Replace(STime, """", ""), ":")
 
             ' For example, "4:05pm" splits into "4" and "05pm". Characters 3-4 are "pm", so the
-            ' hour becomes 16 and the minutes are 5.
-            tmpTime(0) = Integer.Parse(ItemTimePart(0))
+            ' hour becomes 16 and the minutes are 5. Hour 12 counts as 0, so 12:30pm is 12:30.
+            tmpTime(0) = Integer.Parse(ItemTimePart(0)) Mod 12
             If StrComp(Mid(ItemTimePart(1), 3, 2), "pm") = 0 Then tmpTime(0) += 12
             tmpTime(1) = Integer.Parse(Mid(ItemTimePart(1), 1, 2))
             Dim tmp As Date = DateSerial(CInt(ItemPart(2)), CInt(ItemPart(0)), CInt(ItemPart(1)))
@@ -44,7 +44,7 @@ Friend Module YahooFormats
             If (IsNumeric(SDate.Substring(0, 1))) Then 'This is for the current date
                 ItemTimePart = Split(SDate.Replace("""", ""), ":")
 
-                tmpTime(0) = Integer.Parse(ItemTimePart(0))
+                tmpTime(0) = Integer.Parse(ItemTimePart(0)) Mod 12
                 If String.Equals(ItemTimePart(1).Substring(2, 2), "pm") Then tmpTime(0) += 12
                 tmpTime(1) = Integer.Parse(ItemTimePart(1).Substring(0, 2))
                 Dim tmp As Date = Date.Now
