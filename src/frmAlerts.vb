@@ -11,6 +11,14 @@ Public Class frmAlerts
     End Sub
 
     ''' <summary>
+    ''' Shows the view in front even when it is already open, as the phone does.
+    ''' </summary>
+    Public Shadows Sub Show()
+        MyBase.Show()
+        Me.BringToFront()
+    End Sub
+
+    ''' <summary>
     ''' Checks every alert of every stock. When one fires that had not fired before, the list is
     ''' refreshed and the view shown.
     ''' </summary>

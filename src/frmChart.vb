@@ -12,6 +12,14 @@ Public Class frmChart
 
     End Sub
 
+    ''' <summary>
+    ''' Shows the view in front even when it is already open, as the phone does.
+    ''' </summary>
+    Public Shadows Sub Show()
+        MyBase.Show()
+        Me.BringToFront()
+    End Sub
+
     Public Property Stock() As SQ4SMP.BRAREREL.Stock.CStock
         Get
             Return mStock

@@ -15,6 +15,14 @@ Public Class frmPortfolioDetails
         InitializeComponent()
     End Sub
 
+    ''' <summary>
+    ''' Shows the view in front even when it is already open, as the phone does.
+    ''' </summary>
+    Public Shadows Sub Show()
+        MyBase.Show()
+        Me.BringToFront()
+    End Sub
+
     Public Sub DetachFromPortfolio()
         If Not (mPortfolio Is Nothing) Then
             RemoveHandler mPortfolio.OnStockListChanged, AddressOf Me.FillList

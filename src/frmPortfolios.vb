@@ -10,6 +10,14 @@ Public Class frmPortfolios
     End Sub
 
     ''' <summary>
+    ''' Shows the view in front even when it is already open, as the phone does.
+    ''' </summary>
+    Public Shadows Sub Show()
+        MyBase.Show()
+        Me.BringToFront()
+    End Sub
+
+    ''' <summary>
     ''' Row i holds gPortfolios(i + 1), and the selected portfolio's row is the selected row.
     ''' </summary>
     Private Sub FillList()

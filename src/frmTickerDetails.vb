@@ -14,6 +14,14 @@ Public Class frmTickerDetails
         Me.lvDetails.Items.Add(New ListViewItem(New String() {"Updated", String.Empty}))
     End Sub
 
+    ''' <summary>
+    ''' Shows the view in front even when it is already open, as the phone does.
+    ''' </summary>
+    Public Shadows Sub Show()
+        MyBase.Show()
+        Me.BringToFront()
+    End Sub
+
     Public Property Stock() As CStock
         Get
             Return mStock

@@ -24,9 +24,8 @@ Friend Module mGlobals
 
 
     ''' <summary>
-    ''' The control's window is found by capturing the mouse and reading back the capturing
-    ''' window. The message goes to that window's first child (GW_CHILD = 5), and lParam carries
-    ''' the InputMode value.
+    ''' The message goes to the control window's first child (GW_CHILD = 5), and lParam
+    ''' carries the InputMode value.
     ''' </summary>
     Public Sub SetInputMode(ByVal ctrl As Control, ByVal mode As InputMode)
         Dim GW_CHILD As Integer
@@ -35,11 +34,9 @@ Friend Module mGlobals
         GW_CHILD = 5
         WM_IME_CONTROL = Convert.ToUInt16(&HDE)
 
-        ' Capture must be released right after GetCapture, or the control keeps all mouse
-        ' input.
-        ctrl.Capture = True
-        Dim hWnd As System.IntPtr = GetCapture()
-        ctrl.Capture = False
+        ' The control's own handle; taking the mouse capture to read it back blocks under Mono
+        ' with a window manager when the window is not shown yet.
+        Dim hWnd As System.IntPtr = ctrl.Handle
 
         Dim hChild As IntPtr = GetWindow(hWnd, GW_CHILD)
         SendMessage(hChild, WM_IME_CONTROL, Convert.ToUInt16(0), Convert.ToUInt16(mode))

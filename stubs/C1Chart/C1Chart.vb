@@ -266,6 +266,15 @@ Public Class C1Chart
         End Using
     End Sub
 
+    ' Arrow keys come to KeyDown (frmChart steps through the stocks with them).
+    Protected Overrides Function IsInputKey(ByVal keyData As Keys) As Boolean
+        Select Case keyData
+            Case Keys.Left, Keys.Right, Keys.Up, Keys.Down
+                Return True
+        End Select
+        Return MyBase.IsInputKey(keyData)
+    End Function
+
     Protected Overrides Sub OnResize(ByVal e As EventArgs)
         MyBase.OnResize(e)
         Invalidate()

@@ -87,19 +87,14 @@ Public Class CDateTimeInput
 #End Region
 #Region "Public Functions"
     ''' <summary>
-    ''' Gets the control's window handle by briefly taking mouse capture, then sends the mode to the
-    ''' window related to it by requestID. The enum position is the value sent, so reordering
-    ''' InputMode changes what is sent.
+    ''' Sends the mode to the window related to the control's window by requestID. The enum
+    ''' position is the value sent, so reordering InputMode changes what is sent.
     ''' </summary>
     Public Shared Sub SetInputMode(ByVal ctrl As System.Windows.Forms.Control, ByVal mode As InputMode)
         Dim requestID As Integer = 5
         Dim msgID As UInt16 = Convert.ToUInt16(&HDE)
 
-        ctrl.Capture = True
-
-        Dim hFrame As IntPtr = GetCapture()
-
-        ctrl.Capture = False
+        Dim hFrame As IntPtr = ctrl.Handle
 
         Dim hObj As IntPtr = GetWindow(hFrame, requestID)
 
