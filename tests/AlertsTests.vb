@@ -2,29 +2,6 @@ Imports System.IO
 
 <Collection("Program")>
 Public Class AlertsTests
-    ''' <summary>
-    ''' Dialogs (the editor, MsgBox) are answered in turn from a timer: each answer gets the open
-    ''' modal form.
-    ''' </summary>
-    Private Answers As New Queue(Of Action(Of Form))
-    Private WithEvents Answerer As New Timer With {.Interval = 100}
-
-    Private Sub Answerer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Answerer.Tick
-        For Each f As Form In Application.OpenForms
-            If f.Modal AndAlso f.Visible AndAlso Answers.Count > 0 Then
-                Answers.Dequeue()(f)
-                Exit For
-            End If
-        Next
-    End Sub
-
-    Private Sub Answer(ByVal ParamArray actions As Action(Of Form)())
-        For Each a In actions
-            Answers.Enqueue(a)
-        Next
-        Answerer.Start()
-    End Sub
-
     Private Shared NotEditing As Integer
 
     Private Shared Function Edit(ByVal condition As String, ByVal value As String) As Action(Of Form)
@@ -36,9 +13,6 @@ Public Class AlertsTests
                    ed.MenuDone.PerformClick()
                End Sub
     End Function
-
-    Private Shared ReadOnly Reply As Func(Of DialogResult, Action(Of Form)) =
-        Function(r) Sub(f) f.DialogResult = r
 
     ''' <summary>A portfolio of MSFT at 30 and IBM at 80, selected, with the alerts view shown.</summary>
     Private Function StartWithPortfolio() As frmAlerts
@@ -76,9 +50,7 @@ Public Class AlertsTests
 
         ' "abc" is refused, the editor comes back, and "lower than 50" fires at price 30.
         view.lvAlerts.Items(0).Selected = True
-        Answer(Edit("lower", "abc"), Reply(DialogResult.OK), Edit("lower", "50"))
-        view.MenuEdit.PerformClick()
-        Assert.Equal(0, Answers.Count)
+        AnswerDialogs(AddressOf view.MenuEdit.PerformClick, Edit("lower", "abc"), Reply(DialogResult.OK), Edit("lower", "50"))
         Assert.Equal(0, NotEditing)
         Assert.False(gEditAlerts)
         Assert.Equal(AlertOperator.ValueLower, msft.Alerts(1).Operator.Value)
@@ -96,11 +68,9 @@ Public Class AlertsTests
 
         ' Delete asks first: No keeps the alert, Yes removes it.
         view.lvAlerts.Items(1).Selected = True
-        Answer(Reply(DialogResult.No))
-        view.MenuDelete.PerformClick()
+        AnswerDialogs(AddressOf view.MenuDelete.PerformClick, Reply(DialogResult.No))
         Assert.Equal(1, ibm.Alerts.Count)
-        Answer(Reply(DialogResult.Yes))
-        view.MenuDelete.PerformClick()
+        AnswerDialogs(AddressOf view.MenuDelete.PerformClick, Reply(DialogResult.Yes))
         Assert.Equal(0, ibm.Alerts.Count)
         Assert.Equal(1, view.lvAlerts.Items.Count)
         view.Hide()
@@ -118,12 +88,10 @@ Public Class AlertsTests
         view.MenuNew.PerformClick()
         Assert.Equal(0, msft.Alerts.Count)
 
-        Answer(Sub(f) CType(f, frmEditAlerts).MenuCancel.PerformClick())
-        view.EditAlert(msft, 0)
+        AnswerDialogs(Sub() view.EditAlert(msft, 0), Sub(f) CType(f, frmEditAlerts).MenuCancel.PerformClick())
         Assert.Equal(0, msft.Alerts.Count)
 
-        Answer(Edit("greater", "1"))
-        view.EditAlert(msft, 0)
+        AnswerDialogs(Sub() view.EditAlert(msft, 0), Edit("greater", "1"))
         Assert.Equal(1, msft.Alerts.Count)
         Assert.Equal("Price change is greater than 1 Percents", view.lvAlerts.Items(0).SubItems(1).Text)
         Assert.Equal(30.0, msft.Alerts(1).PercentValue)

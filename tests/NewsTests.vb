@@ -30,13 +30,13 @@ Public Class NewsTests
     Private Sub ShowNews(ByVal symbol As String, ByVal answer As Action(Of frmNews))
         Using New QuoteServerRun("", News)
             StartBehindTrial()
-            QuoteServerRun.AnswerDialog(Of frmNews)(Sub(f)
-                                                        answer(f)
-                                                        f.MenuDone.PerformClick()
-                                                    End Sub)
             Dim frm As New frmNews
             frm.Stock = gStocks.Add(symbol)
-            frm.ShowDialog()
+            AnswerDialogs(AddressOf frm.ShowDialog,
+                Sub(f)
+                    answer(f)
+                    CType(f, frmNews).MenuDone.PerformClick()
+                End Sub)
             frm.Dispose()
         End Using
     End Sub

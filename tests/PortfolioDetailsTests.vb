@@ -3,46 +3,6 @@ Imports System.Threading
 
 <Collection("Program")>
 Public Class PortfolioDetailsTests
-    Private mAnswers As New System.Collections.Generic.Queue(Of Action(Of Form))
-    Private mSeen As New System.Collections.Generic.List(Of Form)
-    Private mUnexpected As Integer
-
-    ''' <summary>
-    ''' Each modal dialog the program opens gets the next answer; one beyond them is cancelled
-    ''' and counted, so a test never hangs.
-    ''' </summary>
-    Private Sub ClickAnswering(ByVal item As MenuItem, ByVal ParamArray answers() As Action(Of Form))
-        For Each a As Action(Of Form) In answers
-            mAnswers.Enqueue(a)
-        Next
-        Dim t As New System.Windows.Forms.Timer
-        t.Interval = 100
-        AddHandler t.Tick, AddressOf AnswerTick
-        t.Start()
-        Try
-            item.PerformClick()
-        Finally
-            t.Dispose()
-        End Try
-        Assert.Equal(0, mAnswers.Count)
-        Assert.Equal(0, mUnexpected)
-    End Sub
-
-    Private Sub AnswerTick(ByVal sender As Object, ByVal e As EventArgs)
-        For Each f As Form In Application.OpenForms
-            If f.Modal AndAlso f.Visible AndAlso Not mSeen.Contains(f) Then
-                mSeen.Add(f)
-                If mAnswers.Count > 0 Then
-                    mAnswers.Dequeue()(f)
-                Else
-                    mUnexpected += 1
-                    f.DialogResult = DialogResult.Cancel
-                End If
-                Exit For
-            End If
-        Next
-    End Sub
-
     Private Function View() As frmPortfolioDetails
         Return PortfolioDetails
     End Function
@@ -65,10 +25,6 @@ Public Class PortfolioDetailsTests
                End Sub
     End Function
 
-    Private Shared Function Reply(ByVal result As DialogResult) As Action(Of Form)
-        Return Sub(f) f.DialogResult = result
-    End Function
-
     Private Function Column(ByVal i As Integer) As String
         Dim s As String = String.Empty
         For Each row As ListViewItem In View.lvStocks.Items
@@ -88,7 +44,7 @@ Public Class PortfolioDetailsTests
     <Fact>
     Public Sub BuyAddsRow()
         Start()
-        ClickAnswering(View.MenuBuy, Buy("aapl"))
+        AnswerDialogs(AddressOf View.MenuBuy.PerformClick, Buy("aapl"))
         Assert.Equal(17, View.lvStocks.Items.Count)
         Assert.Equal("AAPL", View.lvStocks.Items(16).Text)
         Assert.Equal(750.0, gPortfolios(1).Stocks("AAPL").BaseValue)
@@ -97,8 +53,8 @@ Public Class PortfolioDetailsTests
     <Fact>
     Public Sub BuyRefusesEmptyAndHeldSymbol()
         Start()
-        ClickAnswering(View.MenuBuy, Buy(""), Reply(DialogResult.OK))
-        ClickAnswering(View.MenuBuy, Buy("MSFT"), Reply(DialogResult.OK))
+        AnswerDialogs(AddressOf View.MenuBuy.PerformClick, Buy(""), Reply(DialogResult.OK))
+        AnswerDialogs(AddressOf View.MenuBuy.PerformClick, Buy("MSFT"), Reply(DialogResult.OK))
         Assert.Equal(16, View.lvStocks.Items.Count)
         Assert.Equal(27.89, gPortfolios(1).Stocks("MSFT").BasePrice)
     End Sub
@@ -107,7 +63,7 @@ Public Class PortfolioDetailsTests
     Public Sub SellRemovesSelectedRow()
         Start()
         View.SelectNextStock(True)
-        ClickAnswering(View.MenuSell, Reply(DialogResult.Yes))
+        AnswerDialogs(AddressOf View.MenuSell.PerformClick, Reply(DialogResult.Yes))
         Assert.Equal(15, View.lvStocks.Items.Count)
         Assert.False(gPortfolios(1).ContainsStock(gStocks.Item("IBM")))
     End Sub
@@ -115,10 +71,11 @@ Public Class PortfolioDetailsTests
     <Fact>
     Public Sub ColumnsKeepOnlyFieldListNames()
         Start()
-        ClickAnswering(View.MenuColumns, Sub(f)
-                                             CType(f, frmInputBox).txtInput.Text = "Symbol;Quantity;Bogus; B.Val;P.Date"
-                                             f.DialogResult = DialogResult.OK
-                                         End Sub)
+        AnswerDialogs(AddressOf View.MenuColumns.PerformClick,
+            Sub(f)
+                CType(f, frmInputBox).txtInput.Text = "Symbol;Quantity;Bogus; B.Val;P.Date"
+                f.DialogResult = DialogResult.OK
+            End Sub)
         Try
             Assert.Equal("Symbol;Quantity;B.Val;P.Date", GetSetting("Fields", ""))
             Assert.Equal(4, View.lvStocks.Columns.Count)
@@ -134,12 +91,13 @@ Public Class PortfolioDetailsTests
         Start()
         View.MenuDemoMode.PerformClick()
         Assert.True(gStocks.DemoMode)
-        ClickAnswering(View.MenuDownload, Sub(f)
-                                              Dim g As frmGetInterval = CType(f, frmGetInterval)
-                                              g.Interval = 2
-                                              g.Decimals = 2
-                                              g.DialogResult = DialogResult.OK
-                                          End Sub)
+        AnswerDialogs(AddressOf View.MenuDownload.PerformClick,
+            Sub(f)
+                Dim g As frmGetInterval = CType(f, frmGetInterval)
+                g.Interval = 2
+                g.Decimals = 2
+                g.DialogResult = DialogResult.OK
+            End Sub)
         Assert.True(gStocks.Downloading)
         Assert.Equal("Stop Download", View.MenuDownload.Text)
         Dim prices As String = Column(1)
@@ -157,10 +115,11 @@ Public Class PortfolioDetailsTests
     <Fact>
     Public Sub ZeroIntervalStartsNothingAndSaysSo()
         Start()
-        ClickAnswering(View.MenuDownload, Sub(f)
-                                              CType(f, frmGetInterval).txtInterval.Text = "soon"
-                                              f.DialogResult = DialogResult.OK
-                                          End Sub, Reply(DialogResult.OK))
+        AnswerDialogs(AddressOf View.MenuDownload.PerformClick,
+            Sub(f)
+                CType(f, frmGetInterval).txtInterval.Text = "soon"
+                f.DialogResult = DialogResult.OK
+            End Sub, Reply(DialogResult.OK))
         Assert.False(gStocks.Downloading)
         Assert.Equal("Start Download", View.MenuDownload.Text)
     End Sub

@@ -1,43 +1,22 @@
 ''' <summary>
 ''' The Portfolios view as the program joins it: its menu items, with the input box and the
-''' message boxes answered from a timer that finds the open modal form.
+''' message boxes answered through AnswerDialogs.
 ''' </summary>
 <Collection("Program")>
 Public Class PortfoliosTests
     Implements IDisposable
 
-    Private mAnswered As New List(Of String)
-
     ''' <summary>
-    ''' The next modal form that opens gets the reply; its caption is recorded.
+    ''' An answer that checks the input box holds prefilled, types text over it and taps Done.
     ''' </summary>
-    Private Sub Answer(ByVal reply As Action(Of Form))
-        Dim t As New Timer With {.Interval = 50}
-        AddHandler t.Tick, Sub()
-                               Dim dialog As Form = Nothing
-                               For Each f As Form In Application.OpenForms
-                                   If f.Modal Then dialog = f
-                               Next
-                               If dialog Is Nothing Then Return
-                               t.Dispose()
-                               mAnswered.Add(dialog.Text)
-                               reply(dialog)
-                           End Sub
-        t.Start()
-    End Sub
-
-    Private Sub AnswerInput(ByVal text As String)
-        Answer(Sub(f)
+    Private Shared Function Input(ByVal text As String, Optional ByVal prefilled As String = "") As Action(Of Form)
+        Return Sub(f)
                    Dim box As frmInputBox = CType(f, frmInputBox)
-                   mAnswered.Add(box.txtInput.Text)
+                   Assert.Equal(prefilled, box.txtInput.Text)
                    box.txtInput.Text = text
                    box.MenuDone.PerformClick()
-               End Sub)
-    End Sub
-
-    Private Sub AnswerMsgBox(ByVal result As DialogResult)
-        Answer(Sub(f) f.DialogResult = result)
-    End Sub
+               End Sub
+    End Function
 
     Private Function Names() As String
         Dim s As String = ""
@@ -55,21 +34,18 @@ Public Class PortfoliosTests
         v.Show()
         Application.DoEvents()
 
-        AnswerInput("Growth")
-        v.MenuNew.PerformClick()
+        AnswerDialogs(AddressOf v.MenuNew.PerformClick, Input("Growth"))
         Assert.Equal("Default portfolio;Growth;", Names())
         Assert.Equal("Growth", v.lvPortfolios.Items(1).Text)
         Assert.Equal("0.0%", v.lvPortfolios.Items(1).SubItems(1).Text)
         Assert.True(v.lvPortfolios.Items(0).Selected)
 
-        AnswerInput("")
-        v.MenuNew.PerformClick()
+        AnswerDialogs(AddressOf v.MenuNew.PerformClick, Input(""))
         Assert.Equal(2, gPortfolios.Count)
 
         v.lvPortfolios.Items(1).Selected = True
-        AnswerInput("Value")
-        v.MenuRename.PerformClick()
-        Assert.Contains("Growth", mAnswered)
+        ' Rename offers the current name.
+        AnswerDialogs(AddressOf v.MenuRename.PerformClick, Input("Value", "Growth"))
         v.lvPortfolios.Items(1).Selected = True
         v.MenuOpen.PerformClick()
         Assert.Equal(2, gSelectedPortfolio)
@@ -99,27 +75,21 @@ Public Class PortfoliosTests
 
         ' No keeps it; Yes deletes one before the selected portfolio, which stays selected.
         v.lvPortfolios.Items(0).Selected = True
-        AnswerMsgBox(DialogResult.No)
-        v.MenuDelete.PerformClick()
+        AnswerDialogs(AddressOf v.MenuDelete.PerformClick, Reply(DialogResult.No))
         Assert.Equal(3, gPortfolios.Count)
-        AnswerMsgBox(DialogResult.Yes)
-        v.MenuDelete.PerformClick()
+        AnswerDialogs(AddressOf v.MenuDelete.PerformClick, Reply(DialogResult.Yes))
         Assert.Equal("X;Y;", Names())
         Assert.Same(y, gPortfolios(gSelectedPortfolio))
 
         ' The selected one, not the first: the one before it becomes selected.
         v.lvPortfolios.Items(1).Selected = True
-        AnswerMsgBox(DialogResult.Yes)
-        v.MenuDelete.PerformClick()
+        AnswerDialogs(AddressOf v.MenuDelete.PerformClick, Reply(DialogResult.Yes))
         Assert.Equal("X;", Names())
         Assert.Equal(1, gSelectedPortfolio)
         Assert.True(v.lvPortfolios.Items(0).Selected)
 
-        ' The last one is refused with a message, whatever the answer.
-        Dim shown As Integer = mAnswered.Count
-        AnswerMsgBox(DialogResult.Yes)
-        v.MenuDelete.PerformClick()
-        Assert.Equal(shown + 1, mAnswered.Count)
+        ' The last one is refused with a message (the one form answered), whatever the answer.
+        AnswerDialogs(AddressOf v.MenuDelete.PerformClick, Reply(DialogResult.Yes))
         Assert.Equal(1, gPortfolios.Count)
 
         SaveStocksAndPortfolios()

@@ -39,28 +39,6 @@ Public Class QuoteServerRun
         m_process.WaitForExit()
         Directory.Delete(m_dir, True)
     End Sub
-
-    ''' <summary>
-    ''' Answers the next form of type T shown with ShowDialog: a timer finds it among the open
-    ''' forms and runs answer on it, which must close it; on an error it is closed here.
-    ''' </summary>
-    Public Shared Sub AnswerDialog(Of T As Form)(ByVal answer As Action(Of T))
-        Dim timer As New Timer With {.Interval = 200}
-        AddHandler timer.Tick, Sub()
-                                   For Each f As Form In Application.OpenForms
-                                       If TypeOf f Is T AndAlso f.Visible Then
-                                           timer.Dispose()
-                                           Try
-                                               answer(CType(f, T))
-                                           Catch ex As Exception
-                                               f.Close()
-                                           End Try
-                                           Exit For
-                                       End If
-                                   Next
-                               End Sub
-        timer.Start()
-    End Sub
 End Class
 
 <Collection("Program")>
@@ -142,13 +120,14 @@ Public Class QuotesTests
         Using New QuoteServerRun(Msft & Ibm, "")
             StartBehindTrial()
             Dim rows() As Object = Nothing
-            QuoteServerRun.AnswerDialog(Of frmTickerInfo)(Sub(f)
-                                                              rows = f.lstResults.Items.Cast(Of Object).ToArray()
-                                                              f.MenuDone.PerformClick()
-                                                          End Sub)
             Dim buy As New frmBuyTicker
             buy.txtSymbol.Text = "micro"
-            buy.MenuDone.PerformClick()
+            AnswerDialogs(AddressOf buy.MenuDone.PerformClick,
+                Sub(f)
+                    Dim info As frmTickerInfo = CType(f, frmTickerInfo)
+                    rows = info.lstResults.Items.Cast(Of Object).ToArray()
+                    info.MenuDone.PerformClick()
+                End Sub)
             Assert.Equal({"MSFT  Microsoft Corporation"}, rows)
             Assert.Equal("MSFT", buy.Ticker)
             buy.Dispose()

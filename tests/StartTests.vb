@@ -92,17 +92,20 @@ Public Class StartTests
     <Fact>
     Public Sub MadeUpRegistrationCodeIsRefused()
         StartBehindTrial()
-        Dim message As New Text.StringBuilder
-        WhenShown("frmRegister", Sub(f)
-                                     Dim r As frmRegister = f
-                                     r.txtName.Text = "Someone"
-                                     r.txtEmail.Text = "someone@example.com"
-                                     r.txtCode.Text = "ABCDE-FGHJK-LMNPQ-RSTUV-WXY12"
-                                     AnswerMsgBox(DialogResult.OK, message)
-                                     r.MenuDone.PerformClick()
-                                 End Sub)
-        ShowRegister()
-        Assert.Equal("Sorry, your registration information is not valid.", message.ToString)
+        Dim message As String = Nothing
+        AnswerDialogs(AddressOf ShowRegister,
+            Sub(f)
+                Dim r As frmRegister = f
+                r.txtName.Text = "Someone"
+                r.txtEmail.Text = "someone@example.com"
+                r.txtCode.Text = "ABCDE-FGHJK-LMNPQ-RSTUV-WXY12"
+                r.MenuDone.PerformClick()
+            End Sub,
+            Sub(f)
+                message = MsgBoxText(f)
+                f.DialogResult = DialogResult.OK
+            End Sub)
+        Assert.Equal("Sorry, your registration information is not valid.", message)
         Assert.False(gReg.IsRegistered())
         Assert.True(gReg.IsAccessGranted())
     End Sub
