@@ -53,8 +53,6 @@ Public Class frmPortfolios
         End If
         gSelectedPortfolio = i
         mGlobals.PortfolioDetails.Show()
-        ' Show does not raise a form that is already visible here, so this view steps aside.
-        Me.Hide()
     End Sub
 
     Private Sub MenuNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuNew.Click
@@ -129,7 +127,6 @@ Public Class frmPortfolios
 
     Private Sub MenuPortfolioDetails_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuPortfolioDetails.Click
         mGlobals.PortfolioDetails.Show()
-        Me.Hide()
     End Sub
 
     ''' <summary>
