@@ -129,6 +129,7 @@ Partial Public Class frmBuyTicker
 		AddHandler Me.txtBasePrice.GotFocus, AddressOf Me.ControlGotFocus
 		AddHandler Me.txtQuantity.GotFocus, AddressOf Me.ControlGotFocus
 		AddHandler Me.dtPurchaseDate.GotFocus, AddressOf Me.ControlGotFocus
+		Me.ClientSize = New System.Drawing.Size(176, 180)
 		Me.Controls.Add(Me.Panel)
 		Me.Controls.Add(Me.sb)
 		Me.Menu = Me.MainMenu

@@ -59,6 +59,7 @@ Partial Class frmChart
         Me.Chart.Size = New System.Drawing.Size(176, 182)
         Me.Chart.SupportInfo = "kABFCo8BCArOANkLOAFXC5EAawuUABELswCQCy4BMgprAE8LBwF4C4EAEwpoAL8LrABQCjcAyAsQAQ=="
         Me.Chart.Text = "C1Chart1"
+        Me.ClientSize = New System.Drawing.Size(176, 182)
         Me.Controls.Add(Me.Chart)
         Me.Menu = Me.MainMenu
         Me.Text = "frmChart"
