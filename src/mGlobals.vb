@@ -10,10 +10,6 @@ Imports System.Runtime.InteropServices
 Friend Module mGlobals
 #Region " Input mode "
     <DllImport("coredll.dll")> _
-    Private Function GetCapture() As IntPtr
-    End Function
-
-    <DllImport("coredll.dll")> _
     Private Function GetWindow(ByVal hWnd As IntPtr, ByVal uCmd As Integer) As IntPtr
     End Function
 

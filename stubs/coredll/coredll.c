@@ -16,7 +16,6 @@ typedef struct {
     void *hIcon, *hProcess;
 } SHELLEXECUTEINFO;
 
-void *GetCapture(void) { return 0; }
 void *GetWindow(void *hWnd, int32_t uCmd) { return 0; }
 uint16_t SendMessage(void *hWnd, uint16_t msg, uint16_t wParam, uint16_t lParam) { return 0; }
 

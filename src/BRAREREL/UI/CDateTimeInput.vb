@@ -423,9 +423,6 @@ Public Class CDateTimeInput
         Return pattern.Substring(ichar - 1, 1)
     End Function
 
-    <System.Runtime.InteropServices.DllImport("coredll.dll", EntryPoint:="GetCapture")> _
-    Private Shared Function GetCapture() As IntPtr
-    End Function
 
     <System.Runtime.InteropServices.DllImport("coredll.dll", EntryPoint:="GetWindow")> _
     Private Shared Function GetWindow(ByVal hWnd As IntPtr, ByVal uCmd As Integer) As IntPtr
