@@ -279,12 +279,13 @@ Friend Module mGlobals
     End Function
 
     ''' <summary>
-    ''' Each view below is created on first access and reused until DisposeViews.
+    ''' Each view below is created on first access and reused until DisposeViews, or until the
+    ''' user closes its window, which disposes it.
     ''' </summary>
     Private mPortfoliosView As frmPortfolios = Nothing
     Public ReadOnly Property PortfoliosView() As frmPortfolios
         Get
-            If mPortfoliosView Is Nothing Then
+            If mPortfoliosView Is Nothing OrElse mPortfoliosView.IsDisposed Then
                 mPortfoliosView = New frmPortfolios
             End If
             Return mPortfoliosView
@@ -305,7 +306,7 @@ Friend Module mGlobals
     Private mTickerDetailsView As frmTickerDetails = Nothing
     Public ReadOnly Property TickerDetails() As frmTickerDetails
         Get
-            If mTickerDetailsView Is Nothing Then
+            If mTickerDetailsView Is Nothing OrElse mTickerDetailsView.IsDisposed Then
                 mTickerDetailsView = New frmTickerDetails
             End If
             ' Set on every access, so the returned form always shows the currently selected
@@ -318,7 +319,7 @@ Friend Module mGlobals
     Private mTickerChart As frmChart = Nothing
     Public ReadOnly Property TickerChart() As frmChart
         Get
-            If mTickerChart Is Nothing Then
+            If mTickerChart Is Nothing OrElse mTickerChart.IsDisposed Then
                 mTickerChart = New frmChart
             End If
             mTickerChart.Stock = PortfolioDetails.SelectedStock
@@ -329,7 +330,7 @@ Friend Module mGlobals
     Private mAlerts As frmAlerts = Nothing
     Public ReadOnly Property AlertsView() As frmAlerts
         Get
-            If mAlerts Is Nothing Then
+            If mAlerts Is Nothing OrElse mAlerts.IsDisposed Then
                 mAlerts = New frmAlerts
             End If
             Return mAlerts

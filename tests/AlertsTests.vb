@@ -112,6 +112,24 @@ Public Class AlertsTests
         view.Hide()
     End Sub
 
+    ''' <summary>
+    ''' The user's close box disposes the view; the menu and a fired alert open a new one.
+    ''' </summary>
+    <Fact>
+    Public Sub ClosedViewOpensAgain()
+        Dim view As frmAlerts = StartWithPortfolio()
+        view.Show()
+        view.Close()
+        PortfolioDetails.MenuAlerts.PerformClick()
+        Assert.True(AlertsView.Visible)
+        AlertsView.Close()
+        gStocks.Item("MSFT").Alerts.Add(New CAlert(PropertyName.PropertyPrice, AlertOperator.ValueGreater, Measure.Points, 1))
+        AlertsView.CheckAlerts()
+        Assert.True(AlertsView.Visible)
+        Assert.Equal("!MSFT", AlertsView.lvAlerts.Items(0).Text)
+        DisposeViews()
+    End Sub
+
     <Theory>
     <InlineData(PropertyName.PropertyPrice, AlertOperator.ValueLower, Measure.Points, 10.5, True)>
     <InlineData(PropertyName.PropertyPrice, AlertOperator.ValueLower, Measure.Points, 10, False)>
