@@ -89,26 +89,26 @@ Public Class frmTickerDetails
 #Region " Private methods "
 
     ''' <summary>
-    ''' The holding is the selected portfolio's item for the stock's symbol. With no stock the
-    ''' values are emptied.
+    ''' The holding is the selected portfolio's item for the stock's symbol. With no stock, or one
+    ''' that the selected portfolio does not hold, the values are emptied.
     ''' </summary>
     Private Sub UpdateDetails()
         Dim item As CPortfolioItem = Nothing
         Dim i As Integer
 
-        If mStock IsNot Nothing Then
+        If mStock IsNot Nothing AndAlso CType(gPortfolios(gSelectedPortfolio), CPortfolio).ContainsStock(mStock) Then
             item = CType(CType(gPortfolios(gSelectedPortfolio), CPortfolio).Stocks(mStock.Symbol), CPortfolioItem)
         End If
 
         Me.lvDetails.BeginUpdate()
         For i = 0 To mGlobals.FieldList.Length - 1
-            If mStock Is Nothing Then
+            If item Is Nothing Then
                 Me.lvDetails.Items(i).SubItems(1).Text = String.Empty
             Else
                 Me.lvDetails.Items(i).SubItems(1).Text = FieldValue(mGlobals.FieldList(i), mStock, item)
             End If
         Next
-        If mStock Is Nothing Then
+        If item Is Nothing Then
             Me.lvDetails.Items(i).SubItems(1).Text = String.Empty
         Else
             Me.lvDetails.Items(i).SubItems(1).Text = mStock.LastUpdate.ToLongTimeString

@@ -66,6 +66,22 @@ Public Class TickerTests
         DisposeViews()
     End Sub
 
+    ''' <summary>
+    ''' After its stock is sold the view, activated again, shows empty values.
+    ''' </summary>
+    <Fact>
+    Public Sub DetailsOfASoldStockAreEmpty()
+        Start()
+        Dim d As frmTickerDetails = TickerDetails
+        d.Stock = gStocks.Item("IBM")
+        d.Show()
+        CType(gPortfolios(1), CPortfolio).DelStock("IBM")
+        Raise(d, "OnActivated", EventArgs.Empty)
+        Assert.Equal("IBM", d.Text)
+        Assert.Equal("", Row(d, "Price"))
+        DisposeViews()
+    End Sub
+
     <Fact>
     Public Sub ChartShowsHeaderInTheChangeColourAndTimeLabels()
         Start()
