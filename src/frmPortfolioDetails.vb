@@ -209,11 +209,7 @@ Public Class frmPortfolioDetails
                         SaveSetting("DownloadType", CInt(frmInterval.DownloadType).ToString())
                         SaveSetting("Decimals", frmInterval.Decimals.ToString())
                         gStocks.DownloadDataType = frmInterval.DownloadType
-                        ' Same patterns as the defaults, with the chosen number of decimals.
-                        Dim decimals As String = String.Empty
-                        If frmInterval.Decimals > 0 Then decimals = "." & New String("0"c, frmInterval.Decimals)
-                        PriceFormat = "#,###,##0" & decimals
-                        SignPriceFormat = "+#,###,##0" & decimals & ";-#,###,##0" & decimals & ";0.0"
+                        SetDecimals(frmInterval.Decimals)
                         gStocks.StartDownloadTimer(frmInterval.Interval)
                     End If
                 End If

@@ -425,6 +425,16 @@ Friend Module mGlobals
     ''' </summary>
     Private DecimalDelimiter As String = (0.1).ToString().Substring(1, 1)
 
+    ''' <summary>
+    ''' The price patterns as the defaults, with the number of decimals chosen in Start Download.
+    ''' </summary>
+    Public Sub SetDecimals(ByVal decimals As Integer)
+        Dim places As String = String.Empty
+        If decimals > 0 Then places = "." & New String("0"c, decimals)
+        PriceFormat = "#,###,##0" & places
+        SignPriceFormat = "+#,###,##0" & places & ";-#,###,##0" & places & ";0.0"
+    End Sub
+
 #End Region
 
     ''' <summary>

@@ -1,7 +1,7 @@
 Module mMain
     ''' <summary>
     ''' The start: the trial or licence check, the saved portfolios (or the default one), the
-    ''' main view, then the save on exit.
+    ''' saved decimals, the main view, then the save on exit.
     ''' </summary>
     Public Sub Main()
         gReg = New cReg
@@ -10,6 +10,7 @@ Module mMain
             If Not gReg.IsAccessGranted() Then Return
         End If
         InitStocksAndPortfolios()
+        SetDecimals(CInt(Val(GetSetting("Decimals", "2"))))
         If gPortfolios.Count = 0 Then
             LoadDefaultPortfolio()
         Else

@@ -35,6 +35,32 @@ Public Class StartTests
         Assert.Equal(DownloadDataTypes.YahooRealTime, gStocks.DownloadDataType)
     End Sub
 
+    ''' <summary>
+    ''' The start, up to the main view, which a timer closes: prices show the saved decimals.
+    ''' </summary>
+    <Fact>
+    Public Sub StartShowsTheSavedDecimals()
+        StartBehindTrial()
+        SaveSetting("Decimals", "3")
+        Dim price As String = Nothing
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick,
+            Sub()
+                timer.Stop()
+                price = PortfolioDetails.lvStocks.Items(0).SubItems(1).Text
+                PortfolioDetails.Close()
+            End Sub
+        timer.Start()
+        Try
+            mMain.Main()
+        Finally
+            timer.Dispose()
+            SaveSetting("Decimals", "2")
+            SetDecimals(2)
+        End Try
+        Assert.Matches("\.\d{3}$", price)
+    End Sub
+
     <Theory>
     <InlineData(2)>
     <InlineData(3)>
