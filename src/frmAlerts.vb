@@ -19,15 +19,15 @@ Public Class frmAlerts
     End Sub
 
     ''' <summary>
-    ''' Checks every alert of every stock. When one fires that had not fired before, the list is
-    ''' refreshed and the view shown.
+    ''' Checks every alert of every stock of the selected portfolio, the stocks that the list
+    ''' shows. When one fires that had not fired before, the list is refreshed and the view shown.
     ''' </summary>
     Public Sub CheckAlerts()
         Dim fired As Boolean = False
-        For Each stock As CStock In gStocks.Items
-            For Each alert As CAlert In stock.Alerts
+        For Each item As CPortfolioItem In gPortfolios(gSelectedPortfolio).Stocks
+            For Each alert As CAlert In item.Stock.Alerts
                 If Not alert.AlertSet Then
-                    alert.GetAlert(stock)
+                    alert.GetAlert(item.Stock)
                     If alert.AlertSet Then fired = True
                 End If
             Next

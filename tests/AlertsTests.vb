@@ -130,6 +130,27 @@ Public Class AlertsTests
         DisposeViews()
     End Sub
 
+    ''' <summary>
+    ''' An alert on a stock of another portfolio fires once that portfolio is selected, so the view
+    ''' that pops up lists it.
+    ''' </summary>
+    <Fact>
+    Public Sub AlertsFireOnTheStocksThatTheViewLists()
+        Dim view As frmAlerts = StartWithPortfolio()
+        Dim other As New CPortfolio
+        other.AddStock("GE", 30, 10)
+        gPortfolios.Add(other)
+        gStocks.Item("MSFT").Alerts.Add(New CAlert(PropertyName.PropertyPrice, AlertOperator.ValueGreater, Measure.Points, 1))
+        gSelectedPortfolio = 2
+        view.CheckAlerts()
+        Assert.False(view.Visible)
+        gSelectedPortfolio = 1
+        view.CheckAlerts()
+        Assert.True(view.Visible)
+        Assert.Equal("!MSFT", view.lvAlerts.Items(0).Text)
+        DisposeViews()
+    End Sub
+
     <Theory>
     <InlineData(PropertyName.PropertyPrice, AlertOperator.ValueLower, Measure.Points, 10.5, True)>
     <InlineData(PropertyName.PropertyPrice, AlertOperator.ValueLower, Measure.Points, 10, False)>
