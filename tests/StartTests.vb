@@ -36,6 +36,17 @@ Public Class StartTests
     End Sub
 
     ''' <summary>
+    ''' A write that fails part way (a full disk here) reaches the caller, which says so.
+    ''' </summary>
+    <Fact>
+    Public Sub StoreReportsAWriteFailure()
+        StartBehindTrial()
+        LoadDefaultPortfolio()
+        Assert.Throws(Of NotSupportedException)(Sub() gStocks.Store(New MemoryStream(New Byte(9) {})))
+        Assert.Throws(Of NotSupportedException)(Sub() gPortfolios(1).Store(New MemoryStream(New Byte(30) {})))
+    End Sub
+
+    ''' <summary>
     ''' The start, up to the main view, which a timer closes: prices show the saved decimals.
     ''' </summary>
     <Fact>

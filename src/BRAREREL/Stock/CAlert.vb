@@ -230,6 +230,7 @@ Public Class CAlert
             bw.Write(m_Value)
             bw.Write(m_PercentValue)
         Catch ex As Exception
+            Throw
         Finally
             bw = Nothing
         End Try

@@ -114,6 +114,7 @@ Public Class CPortfolio
                 item.Store(s)
             Next
         Catch ex As Exception
+            Throw
         Finally
             bw.Flush()
             bw = Nothing

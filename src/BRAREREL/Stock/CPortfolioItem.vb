@@ -156,6 +156,7 @@ Public Class CPortfolioItem
             bw.Write(m_Stock.Symbol)
             WriteDate(m_datePurchase, bw)
         Catch ex As Exception
+            Throw
         Finally
             bw = Nothing
         End Try

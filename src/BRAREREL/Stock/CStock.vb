@@ -204,6 +204,7 @@ Public Class CStock
                 anAlert.Store(s)
             Next
         Catch ex As Exception
+            Throw
         Finally
             ' The writer is only flushed, leaving the caller's stream open for the records that
             ' follow.

@@ -466,6 +466,7 @@ Public Class CStocks
             End Select
             bf.Write(DType)
         Catch ex As Exception
+            Throw
         Finally
             If bf Is Nothing = False Then
                 ' The writer is flushed but not closed, so s stays open for the caller.
