@@ -35,6 +35,26 @@ Public Class StartTests
         Assert.Equal(DownloadDataTypes.YahooRealTime, gStocks.DownloadDataType)
     End Sub
 
+    <Fact>
+    Public Sub StockReadsBackUnderAnotherRegionalFormat()
+        StartBehindTrial()
+        Dim stock As New CStock("MSFT") With {.LastUpdate = New Date(2026, 12, 15)}
+        stock.Alerts.Add(New CAlert(PropertyName.PropertyPrice, AlertOperator.ValueGreater, Measure.Points, 30))
+        Dim ms As New MemoryStream, culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Try
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            stock.Store(ms)
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+            ms.Position = 0
+            stock = New CStock
+            stock.Load(ms)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+        Assert.Equal(New Date(2026, 12, 15), stock.LastUpdate)
+        Assert.Equal(1, stock.Alerts.Count)
+    End Sub
+
     ''' <summary>
     ''' A write that fails part way (a full disk here) reaches the caller, which says so.
     ''' </summary>

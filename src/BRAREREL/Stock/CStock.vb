@@ -150,13 +150,13 @@ Public Class CStock
         Dim anAlert As CAlert
         Try
             br = New BinaryReader(s)
-            ' Dates are kept as short date strings, so the time of day is lost and parsing follows
-            ' the current culture.
+            ' Dates are kept as short date strings of the invariant culture, so the time of day is
+            ' lost and a file reads the same under any regional format.
             mSymbol = br.ReadString.ToUpper
-            Me.LastUpdate = Date.Parse(br.ReadString)
+            Me.LastUpdate = Date.Parse(br.ReadString, Globalization.CultureInfo.InvariantCulture)
             ' This goes through the property, so each load appends one entry to the date history.
             ' Price is set through m_Price instead, which leaves the price history untouched.
-            Me.YahooDate = Date.Parse(br.ReadString)
+            Me.YahooDate = Date.Parse(br.ReadString, Globalization.CultureInfo.InvariantCulture)
             m_Price = br.ReadDouble()
             Net = br.ReadDouble()
             Open = br.ReadDouble()
@@ -186,8 +186,8 @@ Public Class CStock
         Try
             bw = New BinaryWriter(s)
             bw.Write(mSymbol.ToUpper)
-            bw.Write(Me.LastUpdate.ToShortDateString)
-            bw.Write(Me.YahooDate.ToShortDateString)
+            bw.Write(Me.LastUpdate.ToString("d", Globalization.CultureInfo.InvariantCulture))
+            bw.Write(Me.YahooDate.ToString("d", Globalization.CultureInfo.InvariantCulture))
             bw.Write(m_Price)
             bw.Write(Net)
             bw.Write(Open)
