@@ -49,11 +49,14 @@ Public Class TickerTests
 
         ibm.Net = -1.5
         ibm.Price = 123.45
+        CType(gPortfolios(1), CPortfolio).Stocks("IBM").PurchaseDate = Today.AddDays(-730)
         ibm.Notify()
         Assert.Equal("123.45", Row(d, "Price"))
         Assert.Equal("-1.50", Row(d, "Change"))
         Assert.Equal("-1.22%", Row(d, "Ch.%"))
         Assert.Equal("12,345.00", Row(d, "Val."))
+        ' 123.45 / 89.21 over two years is 17.64% a year.
+        Assert.Equal("+17.64%", Row(d, "ARR"))
 
         d.MenuChart.PerformClick()
         Assert.True(TickerChart.Visible)

@@ -67,8 +67,8 @@ Public Class CPortfolioItem
     End Property
 
     ''' <summary>
-    ''' Annual return in percent, computed as (Price / BasePrice) ^ (days / 365) - 1. Price 110,
-    ''' base 100 and 730 days give 1.1 ^ 2 - 1 = 21. For a purchase made today the result is 0.
+    ''' Annual return in percent, computed as (Price / BasePrice) ^ (365 / days) - 1. Price 110,
+    ''' base 100 and 730 days give 1.1 ^ 0.5 - 1 = 4.88. For a purchase made today the result is 0.
     ''' </summary>
     Public ReadOnly Property ARR() As Double
         Get
@@ -78,7 +78,8 @@ Public Class CPortfolioItem
             ts = Date.Today.Subtract(m_datePurchase)
             Dim years As Double
             years = ts.Days / 365.0
-            Return (gain ^ years - 1) * 100
+            If years = 0 Then Return 0
+            Return (gain ^ (1 / years) - 1) * 100
         End Get
     End Property
 
