@@ -104,6 +104,16 @@ Public Class QuotesTests
     End Sub
 
     <Fact>
+    Public Sub DownloadWithNoStocksKeepsGoing()
+        Using New QuoteServerRun(Msft, "")
+            StartBehindTrial()
+            AnswerDialogs(Sub() gStocks.StartDownloadTimer(60))
+            Assert.True(gStocks.Downloading)
+            gStocks.StopDownloadTimer()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub StrToNumberReadsUnparsableTextAsZero()
         Assert.Equal(0.0, YahooFormats.StrToNumber("N/A"))
     End Sub

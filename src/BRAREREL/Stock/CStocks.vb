@@ -310,7 +310,8 @@ Public Class CStocks
         Dim Stock As CStock
         Dim Str As String = ""
 
-        ' Each symbol gets a leading plus, which Substring(1) then drops: "+A+B" becomes "A+B".
+        ' Each symbol gets a leading plus, which Mid(Str, 2) then drops: "+A+B" becomes "A+B", and
+        ' no stocks give an empty list.
         For Each Stock In mCol
             Str += ("+" + Stock.Symbol)
         Next
@@ -318,10 +319,10 @@ Public Class CStocks
         Select Case m_downloadDataType
             Case DownloadDataTypes.YahooECN
                 'Snapshot
-                m_URL = "http://finance.yahoo.com/d/quotes.csv?&f=st5l9c6p4b1a3&e=.csv&s=" + Str.Substring(1)
+                m_URL = "http://finance.yahoo.com/d/quotes.csv?&f=st5l9c6p4b1a3&e=.csv&s=" + Mid(Str, 2)
             Case DownloadDataTypes.YahooRealTime
                 'Realtime - uses delayed "real time" data
-                m_URL = "http://finance.yahoo.com/d/quotes.csv?f=sl1d1t1c1ohgvba&e=.csv&s=" + Str.Substring(1)
+                m_URL = "http://finance.yahoo.com/d/quotes.csv?f=sl1d1t1c1ohgvba&e=.csv&s=" + Mid(Str, 2)
         End Select
     End Sub
 
