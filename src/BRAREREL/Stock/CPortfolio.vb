@@ -143,12 +143,12 @@ Public Class CPortfolio
 
     ''' <summary>
     ''' Returns a fraction: a base of 1000 and a current value of 1100 give 0.1. It returns 0 when
-    ''' the current value is 0 or less.
+    ''' the current value or the base is 0 or less.
     ''' </summary>
     Public Function GainPercent() As Double
         Dim cur As Double = CurrentPrice()
         Dim base As Double = BaseCost()
-        If cur > 0 Then
+        If cur > 0 AndAlso base > 0 Then
             GainPercent = (cur - base) / base
         Else
             GainPercent = 0

@@ -107,7 +107,7 @@ Public Class CStocks
     'clean-up
     Public Sub Dispose() Implements System.IDisposable.Dispose
         'Stop downloading if already startted and reset download variables
-        If (m_Downloading) Then StopDownloadData()
+        If (m_Downloading) Then StopDownloadTimer()
 
         mCol = Nothing
     End Sub
