@@ -217,8 +217,8 @@ Public Class CStocks
                     Else
                         .Price = .Data(99) + .Net
                     End If
-                    .Bid = .Price + Math.Abs(.Net / 2)
-                    .Ask = .Price - Math.Abs(.Net / 2)
+                    .Bid = .Price - Math.Abs(.Net / 2)
+                    .Ask = .Price + Math.Abs(.Net / 2)
                     ' High and Low count only positive history entries, and Low stays positive
                     ' infinity when none is positive.
                     Max = .Data(0)
