@@ -73,14 +73,15 @@ Public Class QuotesTests
     Public Sub EcnRowsAreReadIntoTheStocks()
         ' A trade of today comes as its time, an older one as its month and day (at 16:00).
         Dim today As String = Date.Today.ToString("M/d/yyyy", CultureInfo.InvariantCulture)
-        Using New QuoteServerRun(Msft.Replace("3/2/2007", today) & Ibm, "")
-            Dim s() As CStock = Download(DownloadDataTypes.YahooECN, "MSFT", "IBM")
+        Using New QuoteServerRun(Msft.Replace("3/2/2007", today) & Ibm & Ibm.Replace("IBM", "GE").Replace("3/2/2007", today), "")
+            Dim s() As CStock = Download(DownloadDataTypes.YahooECN, "MSFT", "IBM", "GE")
             With s(0)
                 Assert.Equal({27.87, 0.25, 0, 0, 0, 0, 27.86, 27.88}, {.Price, .Net, .Open, .High, .Low, .Volume, .Bid, .Ask})
                 Assert.Equal(Date.Today.AddHours(16).AddMinutes(5), .YahooDate)
             End With
             Assert.Equal(-0.54, s(1).Net)
             Assert.Equal(New Date(Date.Today.Year, 3, 2, 16, 0, 0), s(1).YahooDate)
+            Assert.Equal(Date.Today.AddHours(12).AddMinutes(30), s(2).YahooDate)
         End Using
     End Sub
 
