@@ -17,8 +17,9 @@ Partial Public Class frmBuyTicker
 			ctl.Width = width - 2
 		Next
 		Me.sb.Minimum = 0
-		' The panel is 200 high, so a 160-high client area gives a scroll range of 0 to 45.
-		Me.sb.Maximum = Me.Panel.Height - height + 5
+		' The panel is 200 high, so a 160-high client area gives a scroll range of 0 to 45, and one
+		' taller than the panel a range of 0 to 0.
+		Me.sb.Maximum = Math.Max(0, Me.Panel.Height - height + 5)
 		Me.sb.Value = 0
 		Me.txtSymbol.Focus()
 	End Sub

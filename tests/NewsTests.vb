@@ -15,16 +15,6 @@ Public Class NewsTests
     End Function
 
     ''' <summary>
-    ''' A key pressed on the control as the message loop routes it: dialog keys (arrows too, unless
-    ''' the control takes them) are handled first, and the rest reach KeyDown.
-    ''' </summary>
-    Private Shared Sub Press(ByVal ctl As Control, ByVal key As Keys)
-        Dim m As Message = Message.Create(ctl.Handle, &H100, New IntPtr(key), IntPtr.Zero)
-        If ctl.PreProcessControlMessage(m) = PreProcessControlState.MessageProcessed Then Return
-        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(ctl, {New KeyEventArgs(key)})
-    End Sub
-
-    ''' <summary>
     ''' Shows frmNews for the symbol as ShowNews does and runs answer on it; then closes it.
     ''' </summary>
     Private Sub ShowNews(ByVal symbol As String, ByVal answer As Action(Of frmNews))

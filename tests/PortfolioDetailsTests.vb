@@ -50,6 +50,27 @@ Public Class PortfolioDetailsTests
         Assert.Equal(750.0, gPortfolios(1).Stocks("AAPL").BaseValue)
     End Sub
 
+    ''' <summary>
+    ''' Right steps from the day to the year; a fifth digit 0 keeps the year that four gave. The
+    ''' window is taller than the fields, which then need no scrolling.
+    ''' </summary>
+    <Fact>
+    Public Sub PurchaseDateTakesTheTypedYear()
+        StartBehindTrial()
+        Thread.CurrentThread.CurrentCulture = CultureInfo.InvariantCulture
+        Using f As New frmBuyTicker
+            f.ClientSize = New Size(176, 300)
+            f.Show()
+            Dim dt As BRAREREL.UI.CDateTimeInput = f.dtPurchaseDate
+            dt.SelectedDate = New Date(2026, 12, 15)
+            Press(dt, Keys.Right)
+            For Each c As Char In "20250"
+                GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dt, {New KeyPressEventArgs(c)})
+            Next
+            Assert.Equal(New Date(2025, 12, 15), dt.SelectedDate)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub BuyRefusesEmptyAndHeldSymbol()
         Start()

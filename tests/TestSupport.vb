@@ -63,6 +63,16 @@ Public Module TestSupport
         Assert.Equal(0, unexpected)
     End Sub
 
+    ''' <summary>
+    ''' A key pressed on the control as the message loop routes it: dialog keys (arrows too, unless
+    ''' the control takes them) are handled first, and the rest reach KeyDown.
+    ''' </summary>
+    Public Sub Press(ByVal ctl As Control, ByVal key As Keys)
+        Dim m As Message = Message.Create(ctl.Handle, &H100, New IntPtr(key), IntPtr.Zero)
+        If ctl.PreProcessControlMessage(m) = PreProcessControlState.MessageProcessed Then Return
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(ctl, {New KeyEventArgs(key)})
+    End Sub
+
     ''' <summary>An answer that closes the dialog or MsgBox with result.</summary>
     Public Function Reply(ByVal result As DialogResult) As Action(Of Form)
         Return Sub(f) f.DialogResult = result

@@ -284,6 +284,13 @@ Public Class CDateTimeInput
             MsgBox("DrawDate: " & ex.Message)
         End Try
     End Sub
+    ''' <summary>
+    ''' Left and Right come to KeyDown instead of moving the focus to another control.
+    ''' </summary>
+    Protected Overrides Function IsInputKey(ByVal keyData As System.Windows.Forms.Keys) As Boolean
+        If keyData = Keys.Left OrElse keyData = Keys.Right Then Return True
+        Return MyBase.IsInputKey(keyData)
+    End Function
     Protected Overrides Sub OnKeyDown(ByVal e As System.Windows.Forms.KeyEventArgs)
         MyBase.OnKeyDown(e)
 
@@ -373,7 +380,12 @@ Public Class CDateTimeInput
             Case EditPartEnum.EditPartYear
                 If i > 2999 Then
                     i = Int32.Parse(ch)
-                    mUserInput = ch
+                    If i = 0 Then
+                        i = mDate.Year
+                        mUserInput = i.ToString
+                    Else
+                        mUserInput = ch
+                    End If
                 End If
 
                 If DateTime.DaysInMonth(i, mDate.Month) < mDate.Day Then
