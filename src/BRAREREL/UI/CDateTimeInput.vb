@@ -71,6 +71,7 @@ Public Class CDateTimeInput
         Set(ByVal Value As System.DateTime)
             mDate = Value
             mPreDate = Value
+            mUserInput = ""
             Invalidate()
         End Set
     End Property
@@ -410,6 +411,8 @@ Public Class CDateTimeInput
     Protected Overrides Sub OnGotFocus(ByVal e As System.EventArgs)
         MyBase.OnGotFocus(e)
         SetInputMode(Me, InputMode.Numbers)
+        mUserInput = ""
+        mPreDate = mDate
         mCurrentSelection = -1
         Do
             SelectNextPart(True)
