@@ -105,11 +105,13 @@ Public Class frmEditAlerts
                 Exit Sub
             End If
 
+            ' The value is read first, so a value that is not a number leaves the alert as it was.
+            Dim value As Double = Double.Parse(txtValue.Text)
             With (mAlert)
                 'Fill in values from the form
                 .PropName.Parse(cbField.Text)
                 .Operator.Parse(cbCondition.Text)
-                .Value = Double.Parse(txtValue.text)
+                .Value = value
                 .Measure.Parse(cbMeasure.Text)
 
                 'If alert is percent related, set appropriate percent value

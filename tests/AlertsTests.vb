@@ -48,8 +48,11 @@ Public Class AlertsTests
         Assert.Equal("MSFT", view.lvAlerts.Items(0).Text)
         Assert.Equal("Price is greater than 100 Points", view.lvAlerts.Items(0).SubItems(1).Text)
 
-        ' "abc" is refused, the editor comes back, and "lower than 50" fires at price 30.
+        ' "abc" is refused, the editor comes back; Cancel then leaves the alert as it was.
         view.lvAlerts.Items(0).Selected = True
+        AnswerDialogs(AddressOf view.MenuEdit.PerformClick, Edit("lower", "abc"), Reply(DialogResult.OK), Sub(f) CType(f, frmEditAlerts).MenuCancel.PerformClick())
+        Assert.Equal(AlertOperator.ValueGreater, msft.Alerts(1).Operator.Value)
+        ' Again, and "lower than 50" fires at price 30.
         AnswerDialogs(AddressOf view.MenuEdit.PerformClick, Edit("lower", "abc"), Reply(DialogResult.OK), Edit("lower", "50"))
         Assert.Equal(0, NotEditing)
         Assert.False(gEditAlerts)
