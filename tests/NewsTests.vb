@@ -33,10 +33,11 @@ Public Class NewsTests
 
     <Fact>
     Public Sub HeadlinesAreListedAndEnterOpensTheSelectedLink()
-        Dim title As String = Nothing, count As Integer, clicked As CNewsItem = Nothing
+        Dim title As String = Nothing, count As Integer, clicked As CNewsItem = Nothing, view As CNewsView = Nothing
         Dim printed As String = Path.GetTempFileName()
         ShowNews("MSFT", Sub(f)
                              title = f.Text
+                             view = f.nvNews
                              count = f.nvNews.NewsCount
                              AddHandler f.nvNews.OnNewsItemClicked, Sub(item) clicked = item
                              ' The coredll stand-in prints the opened address on standard output,
@@ -57,6 +58,7 @@ Public Class NewsTests
         Assert.Equal({"Thu, 01 Mar 2007 18:40:00 GMT", "New research lab", "http://example.com/2", ""},
                      {clicked.NewsDate, clicked.Title, clicked.Link, clicked.Description})
         Assert.Equal("http://example.com/2" & vbLf, File.ReadAllText(printed))
+        Assert.True(view.IsDisposed)
         File.Delete(printed)
     End Sub
 

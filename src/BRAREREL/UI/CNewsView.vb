@@ -596,6 +596,7 @@ Public Class CNewsView : Inherits Control
   End Sub
   Protected Overrides Sub Dispose(ByVal disposing As Boolean)
     m_news = Nothing
+    MyBase.Dispose(disposing)
   End Sub
 #End Region
 
