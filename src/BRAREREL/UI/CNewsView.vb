@@ -126,9 +126,10 @@ Public Class CNewsView : Inherits Control
   'Define Trasparency Color
   Public Property TitleIconTrasparentColor() As Color
     Get
-      Return m_dateBackColor
+      Return m_titleIconTransparentColor
     End Get
     Set(ByVal Value As Color)
+      m_titleIconTransparentColor = Value
       ' The same low and high key makes exactly this color transparent when the icon is drawn.
       m_titleIconAttr.SetColorKey(Value, Value)
     End Set
