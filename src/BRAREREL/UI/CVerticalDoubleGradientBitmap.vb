@@ -28,11 +28,11 @@ Public Class CVerticalDoubleGradientBitmap
             G2 = CenterColor.G
             B2 = CenterColor.B
             ' Step per row over half the height. Height 20, border R 100, center R 220 gives 12
-            ' per row, so row 10 reaches 220.
+            ' per row, so rows 9 and 10 reach 208.
             DRs = (R2 - R1) / (Height / 2)
             DGs = (G2 - G1) / (Height / 2)
             DBs = (B2 - B1) / (Height / 2)
-            For i = 0 To Height \ 2 + 1
+            For i = 0 To (Height - 1) \ 2
                 c = Color.FromArgb(R1 + CInt(i * DRs), G1 + CInt(i * DGs), B1 + CInt(i * DBs))
                 m_bitmap.SetPixel(0, i, c)
                 ' Each row is also written to its mirror row so both halves match.
