@@ -157,6 +157,12 @@ Public Class TickerTests
         Assert.Equal(ch.Stock.Symbol, ch.Text)
         Raise(ch.Chart, "OnKeyDown", New KeyEventArgs(Keys.Left))
         Assert.Same(first, ch.Stock)
+        ' Active, the chart follows the quotes of the stock it stepped to.
+        Raise(ch, "OnActivated", EventArgs.Empty)
+        Raise(ch.Chart, "OnKeyDown", New KeyEventArgs(Keys.Right))
+        ch.Stock.Price = 12.34
+        ch.Stock.Notify()
+        Assert.Contains("12.34", ch.Chart.Header.Text)
         DisposeViews()
     End Sub
 End Class
