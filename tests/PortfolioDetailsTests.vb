@@ -65,7 +65,7 @@ Public Class PortfolioDetailsTests
             dt.SelectedDate = New Date(2026, 12, 15)
             Press(dt, Keys.Right)
             For Each c As Char In "20250"
-                GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dt, {New KeyPressEventArgs(c)})
+                Raise(dt, "OnKeyPress", New KeyPressEventArgs(c))
             Next
             Assert.Equal(New Date(2025, 12, 15), dt.SelectedDate)
         End Using

@@ -64,13 +64,21 @@ Public Module TestSupport
     End Sub
 
     ''' <summary>
+    ''' Calls a protected On... method, as the window system does: OnActivated for the window
+    ''' manager's activation (none runs under xvfb-run), OnKeyDown for a key press.
+    ''' </summary>
+    Public Sub Raise(ByVal target As Control, ByVal method As String, ByVal e As EventArgs)
+        target.GetType().GetMethod(method, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(target, New Object() {e})
+    End Sub
+
+    ''' <summary>
     ''' A key pressed on the control as the message loop routes it: dialog keys (arrows too, unless
     ''' the control takes them) are handled first, and the rest reach KeyDown.
     ''' </summary>
     Public Sub Press(ByVal ctl As Control, ByVal key As Keys)
         Dim m As Message = Message.Create(ctl.Handle, &H100, New IntPtr(key), IntPtr.Zero)
         If ctl.PreProcessControlMessage(m) = PreProcessControlState.MessageProcessed Then Return
-        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(ctl, {New KeyEventArgs(key)})
+        Raise(ctl, "OnKeyDown", New KeyEventArgs(key))
     End Sub
 
     ''' <summary>An answer that closes the dialog or MsgBox with result.</summary>

@@ -1,15 +1,5 @@
-Imports System.Reflection
-
 <Collection("Program")>
 Public Class TickerTests
-
-    ''' <summary>
-    ''' Calls a protected On... method, as the window system does: OnActivated for the window
-    ''' manager's activation (none runs under xvfb-run), OnKeyDown for a key press.
-    ''' </summary>
-    Private Shared Sub Raise(ByVal target As Control, ByVal method As String, ByVal e As EventArgs)
-        target.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, New Object() {e})
-    End Sub
 
     Private Shared Function Row(ByVal d As frmTickerDetails, ByVal name As String) As String
         For Each item As ListViewItem In d.lvDetails.Items
