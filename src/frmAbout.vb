@@ -21,11 +21,13 @@ Partial Public Class frmAbout
         Dim lFont As Font = Nothing
         Dim lBrush As Drawing.Brush = Nothing
         Dim lImg As Bitmap = Nothing
+        Dim lStream As IO.Stream = Nothing
         Dim idAttr As New Drawing.Imaging.ImageAttributes
         Dim dim1 As SizeF
         Try
             e.Graphics.Clear(Color.Orange)
-            lImg = New Bitmap(Reflection.Assembly.GetExecutingAssembly.GetManifestResourceStream("SQ4SMP.vo.png"))
+            lStream = Reflection.Assembly.GetExecutingAssembly.GetManifestResourceStream("SQ4SMP.vo.png")
+            lImg = New Bitmap(lStream)
             ' The top-left pixel's color is treated as transparent, so the logo's corner color
             ' must be its background color.
             idAttr.SetColorKey(lImg.GetPixel(0, 0), lImg.GetPixel(0, 0))
@@ -86,6 +88,10 @@ Partial Public Class frmAbout
             If Not lImg Is Nothing Then
                 lImg.Dispose()
                 lImg = Nothing
+            End If
+            If Not lStream Is Nothing Then
+                lStream.Close()
+                lStream = Nothing
             End If
             If Not lFont Is Nothing Then
                 lFont.Dispose()
