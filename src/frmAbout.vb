@@ -52,8 +52,9 @@ Partial Public Class frmAbout
             lBrush = New SolidBrush(Color.Blue)
             aText = "Version: " & Reflection.Assembly.GetExecutingAssembly.GetName.Version.ToString()
             dim1 = e.Graphics.MeasureString(aText, lFont)
-            ' From here on, lines start at x = 6 and use the full width below the title block.
-            RF = New RectangleF(6, RF.Y + RF.Height + 2, Me.ClientRectangle.Width - 4, dim1.Height)
+            ' From here on, lines start at x = 6 and use the full width below the title block, less 6 px
+            ' on each side.
+            RF = New RectangleF(6, RF.Y + RF.Height + 2, Me.ClientRectangle.Width - 12, dim1.Height)
             e.Graphics.DrawString(aText, lFont, lBrush, RF)
             lFont = New Font("Nina", 10, FontStyle.Regular)
             lBrush = New SolidBrush(Color.Blue)
