@@ -531,6 +531,7 @@ Public Class CNewsView : Inherits Control
     End If
 
     DrawNewsItem(m_selectedItem, g, starty)
+    g.Dispose()
 
     'Free Brushes
     m_titleBackImage.Dispose()
