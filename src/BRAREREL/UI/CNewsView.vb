@@ -629,7 +629,8 @@ Public Class CNewsView : Inherits Control
     Return MyBase.IsInputKey(keyData)
   End Function
   ''' <summary>
-  ''' Up and Down stop at the first and last items. Enter reports the selected item.
+  ''' Up and Down stop at the first and last items, and Down waits for RefreshContent to select one.
+  ''' Enter reports the selected item.
   ''' </summary>
   Private Sub CNewsView_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
     'Handle key presses
@@ -641,7 +642,7 @@ Public Class CNewsView : Inherits Control
           SelectItem(True)
         End If
       Case Windows.Forms.Keys.Down
-        If m_selectedItem < m_news.Count - 1 Then
+        If m_selectedItem > -1 AndAlso m_selectedItem < m_news.Count - 1 Then
           SelectItem(False)
           m_selectedItem += 1
           SelectItem(True)
