@@ -51,7 +51,7 @@ Public Class frmChart
         Const Count As Integer = 100
 
         Dim ds1 As C1.Win.C1Chart.ChartDataSeries
-        Dim y(Count - 1) As Single
+        Dim x(Count - 1) As Single
         Dim i As Integer
 
         ' Fonts, colors, etc.:
@@ -124,13 +124,13 @@ Public Class frmChart
             ds1.LineStyle.Thickness = 1
             ' X holds fixed slots 0 to 99. UpdateChart copies only Y from the stock's Data, so
             ' at most 100 points are plotted.
-            ds1.Y.Length = 100
+            ds1.Y.Length = Count
             ds1.SymbolStyle.Size = 0
-            ds1.X.Length = 100
-            For i = 0 To 99
-                y(i) = i
+            ds1.X.Length = Count
+            For i = 0 To Count - 1
+                x(i) = i
             Next
-            ds1.X.CopyDataIn(y)
+            ds1.X.CopyDataIn(x)
         End With
     End Sub
 
@@ -151,7 +151,7 @@ Public Class frmChart
             ' NetPercent is a fraction, so 0.0123 shows as +1.23% and an exact zero as 0.0%.
             title.Text = mStock.Symbol.ToUpper & ControlChars.NewLine & mStock.Price.ToString(mGlobals.PriceFormat) & _
                          " " & mStock.Net.ToString(mGlobals.SignPriceFormat) & " (" & _
-                         CDbl(mStock.NetPercent).ToString("+#,###,##0.00%;-#,###,##0.00%;0.0%") & ")"
+                         mStock.NetPercent.ToString(mGlobals.PercentFormat) & ")"
 
             If mStock.Net < 0 Then
                 Chart.Header.Style.ForeColor = m_fallColor
@@ -262,7 +262,7 @@ Public Class frmChart
         mStock = Nothing
     End Sub
 
-    Private Sub MenuNews_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuMenu.Click
+    Private Sub MenuMenu_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuMenu.Click
         mGlobals.ShowNews()
     End Sub
 
@@ -270,7 +270,7 @@ Public Class frmChart
         mGlobals.TickerDetails.Show()
     End Sub
 
-    Private Sub MenuNews_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuNews.Click
+    Private Sub MenuNews_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuNews.Click
         mGlobals.ShowNews()
     End Sub
 
