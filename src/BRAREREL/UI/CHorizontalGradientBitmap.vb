@@ -72,7 +72,7 @@ Public Class CHorizontalGradientBitmap
     '''-----------------------------------------------------------------------------
     Public Sub Dispose() Implements IDisposable.Dispose
         If Not (m_bitmap Is Nothing) Then
-            CType(m_bitmap, System.Drawing.Image).Dispose()
+            m_bitmap.Dispose()
         End If
         ' Cleared so a second Dispose does nothing.
         m_bitmap = Nothing

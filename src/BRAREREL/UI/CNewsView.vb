@@ -123,8 +123,8 @@ Public Class CNewsView : Inherits Control
       m_descriptionFont = Value
     End Set
   End Property
-  'Define Trasparency Color
-  Public Property TitleIconTrasparentColor() As Color
+  'Define Transparency Color
+  Public Property TitleIconTransparentColor() As Color
     Get
       Return m_titleIconTransparentColor
     End Get
@@ -305,7 +305,7 @@ Public Class CNewsView : Inherits Control
   End Sub
 
   'Items Buffer
-  Private Function CaculateItemsHeights() As Integer
+  Private Function CalculateItemsHeights() As Integer
     Dim g As Graphics = Nothing
     If m_news.Count > 0 Then
       Dim i, h As Integer
@@ -391,7 +391,7 @@ Public Class CNewsView : Inherits Control
     Dim g As Graphics
 
     'Update & Create Buffer
-    i = CaculateItemsHeights()
+    i = CalculateItemsHeights()
 
     If i > 0 Then
 
@@ -405,7 +405,7 @@ Public Class CNewsView : Inherits Control
       m_dateBrush = New SolidBrush(m_dateColor)
       m_titleBrush = New SolidBrush(m_titleColor)
       m_descriptionBrush = New SolidBrush(m_descriptionColor)
-      ' Needs the m_dateHeight set by CaculateItemsHeights, so measuring must run first.
+      ' Needs the m_dateHeight set by CalculateItemsHeights, so measuring must run first.
       m_titleBackImage = (New CVerticalDoubleGradientBitmap(m_dateHeight, m_itemBorderColor, m_dateBackColor)).GetBitmap
       m_delimiterImage = (New CHorizontalGradientBitmap(m_itemsbuf.Width \ 2, m_descriptionColor, m_itemBackColor)).GetBitmap
 
