@@ -158,7 +158,7 @@ Public Class CDateTimeInput
         Dim index As Integer
         Dim tryAgain As Boolean
 
-        index = Parent.Controls.IndexOf(CType(Me, Control))
+        index = Parent.Controls.IndexOf(Me)
         tryAgain = False
         Do
             If forward Then
@@ -182,7 +182,7 @@ Public Class CDateTimeInput
     End Sub
 #End Region
 
-#Region "Protected Funtions"
+#Region "Protected Functions"
     ''' <summary>
     ''' Left empty because DrawDate clears the whole area with BackColor itself.
     ''' </summary>
@@ -192,19 +192,19 @@ Public Class CDateTimeInput
         DrawDate(e.Graphics)
     End Sub
     Private Sub DrawDate(ByVal g As Graphics)
-        Dim sRight As String = String.Empty
+        Dim sPart As String = String.Empty
         Dim default_format As DateTimeFormatInfo = System.Globalization.CultureInfo.CurrentCulture.DateTimeFormat
         Dim Delim As String
-        Dim Right As String
+        Dim FocusedPattern As String
         Dim LeftChar As Integer
         Dim RightChar As Integer
-        Dim RightLength As Integer
-        Dim RightStart As Integer
-        Dim Left As String
+        Dim PartLength As Integer
+        Dim PartStart As Integer
+        Dim DateText As String
         Dim TempStr As String
         Dim X As Single
         Dim Y As Single
-        Dim SizeF As System.Drawing.Size
+        Dim TextSize As System.Drawing.Size
 
         Try
             g.Clear(BackColor)
@@ -212,15 +212,15 @@ Public Class CDateTimeInput
                 g.DrawRectangle(New System.Drawing.Pen(ForeColor), 0, 0, Width - 1, Height - 1)
 
                 ' The focused view always shows a four-digit year, so "d/M/yy" becomes "d/M/yyyy".
-                Right = default_format.ShortDatePattern
-                If Right.IndexOf("yyyy") = -1 Then
-                    If Right.IndexOf("yy") <> -1 Then
-                        Right = Right.Replace("yy", "yyyy")
-                    ElseIf Right.IndexOf("y") <> -1 Then
-                        Right = Right.Replace("y", "yyyy")
+                FocusedPattern = default_format.ShortDatePattern
+                If FocusedPattern.IndexOf("yyyy") = -1 Then
+                    If FocusedPattern.IndexOf("yy") <> -1 Then
+                        FocusedPattern = FocusedPattern.Replace("yy", "yyyy")
+                    ElseIf FocusedPattern.IndexOf("y") <> -1 Then
+                        FocusedPattern = FocusedPattern.Replace("y", "yyyy")
                     End If
                 End If
-                Left = mPreDate.ToString(Right)
+                DateText = mPreDate.ToString(FocusedPattern)
 
                 ' Find first part of string
                 Delim = GetDelimiter(default_format.ShortDatePattern)
@@ -230,56 +230,56 @@ Public Class CDateTimeInput
                 ' Mark the edit part
                 Select Case mEditPart
                     Case EditPartEnum.EditPartDay
-                        sRight = "d"
+                        sPart = "d"
                     Case EditPartEnum.EditPartMonth
-                        sRight = "M"
+                        sPart = "M"
                     Case EditPartEnum.EditPartYear
-                        sRight = "y"
+                        sPart = "y"
                 End Select
                 ' Works out whether the edit part is first, second or third in the pattern. Its
                 ' span is then found in the formatted text rather than in the pattern, since "d"
                 ' or "M" can render as one or two digits. With "dd/MM/yyyy" the month spans
                 ' characters 3 to 4.
-                If default_format.ShortDatePattern.Substring(0, 1).Equals(sRight) Then
-                    RightStart = 0
-                    RightLength = Left.IndexOf(Delim)
-                ElseIf default_format.ShortDatePattern.Substring(LeftChar + 1, 1).Equals(sRight) Then
-                    LeftChar = Left.IndexOf(Delim)
-                    RightChar = Left.IndexOf(Delim, LeftChar + 1)
-                    RightStart = LeftChar + 1
-                    RightLength = RightChar - LeftChar - 1
+                If default_format.ShortDatePattern.Substring(0, 1).Equals(sPart) Then
+                    PartStart = 0
+                    PartLength = DateText.IndexOf(Delim)
+                ElseIf default_format.ShortDatePattern.Substring(LeftChar + 1, 1).Equals(sPart) Then
+                    LeftChar = DateText.IndexOf(Delim)
+                    RightChar = DateText.IndexOf(Delim, LeftChar + 1)
+                    PartStart = LeftChar + 1
+                    PartLength = RightChar - LeftChar - 1
                 Else
-                    LeftChar = Left.IndexOf(Delim)
-                    RightChar = Left.IndexOf(Delim, LeftChar + 1)
-                    RightStart = RightChar + 1
-                    RightLength = Left.Length - RightChar - 1
+                    LeftChar = DateText.IndexOf(Delim)
+                    RightChar = DateText.IndexOf(Delim, LeftChar + 1)
+                    PartStart = RightChar + 1
+                    PartLength = DateText.Length - RightChar - 1
                 End If
 
                 X = 2
-                Y = Convert.ToInt32(Height - g.MeasureString(Left, Font).Height) \ 2
+                Y = Convert.ToInt32(Height - g.MeasureString(DateText, Font).Height) \ 2
 
-                If RightStart > 0 Then
-                    sRight = Left.Substring(0, RightStart)
-                    g.DrawString(sRight, Font, New SolidBrush(ForeColor), X, Y)
-                    X += g.MeasureString(sRight, Font).Width
+                If PartStart > 0 Then
+                    sPart = DateText.Substring(0, PartStart)
+                    g.DrawString(sPart, Font, New SolidBrush(ForeColor), X, Y)
+                    X += g.MeasureString(sPart, Font).Width
                 End If
-                sRight = Left.Substring(RightStart, RightLength)
-                SizeF = g.MeasureString(sRight, Font).ToSize
-                g.FillRectangle(New SolidBrush(mSelectedBackColor), Convert.ToInt32(X), Convert.ToInt32(Y), SizeF.Width, SizeF.Height)
-                g.DrawString(sRight, Font, New SolidBrush(mSelectedForeColor), X, Y)
-                X += SizeF.Width
+                sPart = DateText.Substring(PartStart, PartLength)
+                TextSize = g.MeasureString(sPart, Font).ToSize
+                g.FillRectangle(New SolidBrush(mSelectedBackColor), Convert.ToInt32(X), Convert.ToInt32(Y), TextSize.Width, TextSize.Height)
+                g.DrawString(sPart, Font, New SolidBrush(mSelectedForeColor), X, Y)
+                X += TextSize.Width
 
-                If RightStart + RightLength < Left.Length Then
-                    sRight = Left.Substring(RightStart + RightLength)
-                    g.DrawString(sRight, Font, New SolidBrush(ForeColor), X, Y)
-                    X += g.MeasureString(sRight, Font).Width
+                If PartStart + PartLength < DateText.Length Then
+                    sPart = DateText.Substring(PartStart + PartLength)
+                    g.DrawString(sPart, Font, New SolidBrush(ForeColor), X, Y)
+                    X += g.MeasureString(sPart, Font).Width
                 End If
             Else
                 ' Unfocused, the committed date is drawn in the culture's own pattern with no
                 ' border or highlight.
                 TempStr = mDate.ToString(default_format.ShortDatePattern)
-                SizeF = g.MeasureString(TempStr, Font).ToSize
-                g.DrawString(TempStr, Font, New SolidBrush(ForeColor), 0, (Height - SizeF.Height) \ 2)
+                TextSize = g.MeasureString(TempStr, Font).ToSize
+                g.DrawString(TempStr, Font, New SolidBrush(ForeColor), 0, (Height - TextSize.Height) \ 2)
             End If
         Catch ex As Exception
             MsgBox("DrawDate: " & ex.Message)
