@@ -123,26 +123,13 @@ Public Class CPortfolioItem
     ''' Invalid values throw, and Load catches the error.
     ''' </summary>
     Private Function ReadDate(ByVal br As BinaryReader) As Date
-        Dim y As Integer
-        Dim M As Integer
-        Dim d As Integer
-        y = br.ReadInt32
-        M = br.ReadInt32
-        d = br.ReadInt32
-        Dim dt As New Date(y, M, d)
-        Return (dt)
+        Return New Date(br.ReadInt32, br.ReadInt32, br.ReadInt32)
     End Function
 
     Private Sub WriteDate(ByVal dt As Date, ByVal bw As BinaryWriter)
-        Dim y As Integer
-        Dim M As Integer
-        Dim d As Integer
-        y = dt.Year
-        M = dt.Month
-        d = dt.Day
-        bw.Write(y)
-        bw.Write(M)
-        bw.Write(d)
+        bw.Write(dt.Year)
+        bw.Write(dt.Month)
+        bw.Write(dt.Day)
     End Sub
 
     Public Sub Store(ByVal s As Stream) Implements IStorable.Store

@@ -162,8 +162,7 @@ Public Class CStocks
 
             ' After a failed download Str is empty, so the single empty line has fewer than six
             ' fields and nothing is parsed.
-            Dim tData As String = Str
-            Dim iData() As String = Split(tData, vbCrLf)
+            Dim iData() As String = Split(Str, vbCrLf)
 
             Dim Data As String
             For Each Data In iData
