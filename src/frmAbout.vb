@@ -23,7 +23,7 @@ Partial Public Class frmAbout
         Dim lImg As Bitmap = Nothing
         Dim lStream As IO.Stream = Nothing
         Dim idAttr As New Drawing.Imaging.ImageAttributes
-        Dim dim1 As SizeF
+        Dim TextSize As SizeF
         Try
             e.Graphics.Clear(Color.Orange)
             lStream = Reflection.Assembly.GetExecutingAssembly.GetManifestResourceStream("SQ4SMP.vo.png")
@@ -36,31 +36,31 @@ Partial Public Class frmAbout
             lBrush = New SolidBrush(Color.Blue)
             Dim aText As String = "Stock Quotes"
             Dim RF As RectangleF
-            dim1 = e.Graphics.MeasureString(aText, lFont)
+            TextSize = e.Graphics.MeasureString(aText, lFont)
             ' The title sits 10 px right of the logo. For example, with a 176 px client and a 48
             ' px logo, x = 58 and width = 122.
-            RF = New RectangleF(lImg.Width + 10, 4, Me.ClientRectangle.Width - lImg.Width - 6, dim1.Height)
+            RF = New RectangleF(lImg.Width + 10, 4, Me.ClientRectangle.Width - lImg.Width - 6, TextSize.Height)
             e.Graphics.DrawString(aText, lFont, lBrush, RF)
             lFont = New Font("Nina", 14, FontStyle.Bold)
             lBrush = New SolidBrush(Color.Blue)
             aText = "for Smartphone"
-            dim1 = e.Graphics.MeasureString(aText, lFont)
+            TextSize = e.Graphics.MeasureString(aText, lFont)
             ' RF.Y was 4, so 6 + RF.Height leaves a 2 px gap under the first title line.
-            RF = New RectangleF(RF.X, 6 + RF.Height, Me.ClientRectangle.Width - lImg.Width - 6, dim1.Height)
+            RF = New RectangleF(RF.X, 6 + RF.Height, Me.ClientRectangle.Width - lImg.Width - 6, TextSize.Height)
             e.Graphics.DrawString(aText, lFont, lBrush, RF)
             lFont = New Font("Nina", 10, FontStyle.Regular)
             lBrush = New SolidBrush(Color.Blue)
             aText = "Version: " & Reflection.Assembly.GetExecutingAssembly.GetName.Version.ToString()
-            dim1 = e.Graphics.MeasureString(aText, lFont)
+            TextSize = e.Graphics.MeasureString(aText, lFont)
             ' From here on, lines start at x = 6 and use the full width below the title block, less 6 px
             ' on each side.
-            RF = New RectangleF(6, RF.Y + RF.Height + 2, Me.ClientRectangle.Width - 12, dim1.Height)
+            RF = New RectangleF(6, RF.Y + RF.Height + 2, Me.ClientRectangle.Width - 12, TextSize.Height)
             e.Graphics.DrawString(aText, lFont, lBrush, RF)
             lFont = New Font("Nina", 10, FontStyle.Regular)
             lBrush = New SolidBrush(Color.Blue)
             aText = ".NET CF: " & Environment.Version.ToString
-            dim1 = e.Graphics.MeasureString(aText, lFont)
-            RF = New RectangleF(RF.X, RF.Y + RF.Height, RF.Width, dim1.Height)
+            TextSize = e.Graphics.MeasureString(aText, lFont)
+            RF = New RectangleF(RF.X, RF.Y + RF.Height, RF.Width, TextSize.Height)
             e.Graphics.DrawString(aText, lFont, lBrush, RF)
             lFont = New Font("Nina", 10, FontStyle.Bold)
             lBrush = New SolidBrush(Color.Black)
@@ -69,9 +69,9 @@ Partial Public Class frmAbout
             Else
                 aText = "Trial: " & gReg.RestDays & " day(s)"
             End If
-            dim1 = e.Graphics.MeasureString(aText, lFont)
+            TextSize = e.Graphics.MeasureString(aText, lFont)
             ' Twice the measured height leaves room for a long name to wrap onto a second line.
-            RF = New RectangleF(RF.X, RF.Y + RF.Height, RF.Width, dim1.Height * 2)
+            RF = New RectangleF(RF.X, RF.Y + RF.Height, RF.Width, TextSize.Height * 2)
             e.Graphics.DrawString(aText, lFont, lBrush, RF)
             lFont = New Font("Nina", 8, FontStyle.Regular)
             lBrush = New SolidBrush(Color.SaddleBrown)

@@ -60,7 +60,7 @@ Public Class frmEditAlerts
             End If
 
             'Load edit info
-            txtSymbol.text = Stock.Symbol.ToString
+            txtSymbol.Text = Stock.Symbol
             SetComboValue(cbField, mAlert.PropName.ToString)
             SetComboValue(cbCondition, mAlert.Operator.ToString)
             ' General format, so AcceptChanges can read it back with Double.Parse.
@@ -85,7 +85,7 @@ Public Class frmEditAlerts
 
         Dim strVal As String, i As Integer
 
-        strVal = Value.ToString.ToLower
+        strVal = Value.ToLower
 
         'Select proper combobox column
         For i = 0 To Combo.Items.Count - 1
