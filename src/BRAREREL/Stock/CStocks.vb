@@ -209,25 +209,24 @@ Public Class CStocks
                     If .Net > 0 And .Net < 0.2 Then .Net = 0
                     If .Price < Math.Abs(.Net * 10) Then .Net = Math.Abs(.Net)
 
-                    ' When Data(99) is nonzero it is the base price. Data must have at least 100
-                    ' entries.
-                    If .Data(99) = 0 Then
+                    ' When the newest entry of Data is nonzero it is the base price.
+                    If .Data(CStock.BufferSize - 1) = 0 Then
                         .Price += .Net
                     Else
-                        .Price = .Data(99) + .Net
+                        .Price = .Data(CStock.BufferSize - 1) + .Net
                     End If
                     .Bid = .Price - Math.Abs(.Net / 2)
                     .Ask = .Price + Math.Abs(.Net / 2)
                     ' High and Low count only positive history entries, and Low stays positive
                     ' infinity when none is positive.
                     Max = .Data(0)
-                    For i = 1 To 99
+                    For i = 1 To CStock.BufferSize - 1
                         If .Data(i) > 0 AndAlso Max < .Data(i) Then Max = .Data(i)
                     Next
                     .High = Max
 
                     Max = Single.PositiveInfinity
-                    For i = 0 To 99
+                    For i = 0 To CStock.BufferSize - 1
                         If .Data(i) > 0 AndAlso Max > .Data(i) Then Max = .Data(i)
                     Next
                     .Low = Max
@@ -235,7 +234,7 @@ Public Class CStocks
                     ' Open is the first positive entry from Data(1) on, or Data(0) if there is
                     ' none.
                     Max = .Data(0)
-                    For i = 1 To 99
+                    For i = 1 To CStock.BufferSize - 1
                         If .Data(i) > 0 Then
                             Max = .Data(i)
                             Exit For
