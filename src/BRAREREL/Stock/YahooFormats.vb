@@ -8,7 +8,6 @@ Friend Module YahooFormats
         Dim ItemPart() As String 'This will contain the date parts MM, dd, yyyy
         Dim ItemTimePart() As String 'This will contain the time parts hh:mm 
         Dim tmpTime As Integer() = New Integer() {0, 0}
-        Dim tmpDate As Integer() = New Integer() {0, 0, 0}
 
         Try
             ' Quotes are stripped before splitting. The date is read as month/day/year, and the
@@ -92,8 +91,7 @@ Friend Module YahooFormats
         If StrComp(Temp, "nov") = 0 Then Return 11
         If StrComp(Temp, "dec") = 0 Then Return 12
         ' Unknown names fall back to the current month rather than failing.
-        Dim tmpDate As Date = Date.Now
-        Return tmpDate.Month
+        Return Date.Now.Month
     End Function
 
 
