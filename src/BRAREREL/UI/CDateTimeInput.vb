@@ -88,18 +88,18 @@ Public Class CDateTimeInput
 #End Region
 #Region "Public Functions"
     ''' <summary>
-    ''' Sends the mode to the window related to the control's window by requestID. The enum
-    ''' position is the value sent, so reordering InputMode changes what is sent.
+    ''' Sends the mode to the control window's first child (GW_CHILD), as mGlobals.SetInputMode
+    ''' does. The enum position is the value sent, so reordering InputMode changes what is sent.
     ''' </summary>
     Public Shared Sub SetInputMode(ByVal ctrl As System.Windows.Forms.Control, ByVal mode As InputMode)
-        Dim requestID As Integer = 5
-        Dim msgID As UInt16 = Convert.ToUInt16(&HDE)
+        Dim GW_CHILD As Integer = 5
+        Dim WM_IME_CONTROL As UInt16 = Convert.ToUInt16(&HDE)
 
-        Dim hFrame As IntPtr = ctrl.Handle
+        Dim hWnd As IntPtr = ctrl.Handle
 
-        Dim hObj As IntPtr = GetWindow(hFrame, requestID)
+        Dim hChild As IntPtr = GetWindow(hWnd, GW_CHILD)
 
-        SendMessage(hObj, msgID, Convert.ToUInt16(0), Convert.ToUInt16(CInt(mode)))
+        SendMessage(hChild, WM_IME_CONTROL, Convert.ToUInt16(0), Convert.ToUInt16(CInt(mode)))
     End Sub
 #End Region
 
